@@ -1,0 +1,101 @@
+Partial Public Class TeacherCxjgListImages
+
+    '''<summary>
+    '''LitTitle 控件。
+    '''</summary>
+    '''<remarks>
+    '''自动生成的字段。
+    '''若要进行修改，请将字段声明从设计器文件移到代码隐藏文件。
+    '''</remarks>
+    Protected WithEvents LitTitle As Global.System.Web.UI.WebControls.Literal
+
+    '''<summary>
+    '''LiteralFY 控件。
+    '''</summary>
+    '''<remarks>
+    '''自动生成的字段。
+    '''若要进行修改，请将字段声明从设计器文件移到代码隐藏文件。
+    '''</remarks>
+    Protected WithEvents LiteralFY As Global.System.Web.UI.WebControls.Literal
+
+    '''<summary>
+    '''DataArtList 控件。
+    '''</summary>
+    '''<remarks>
+    '''自动生成的字段。
+    '''若要进行修改，请将字段声明从设计器文件移到代码隐藏文件。
+    '''</remarks>
+    Protected WithEvents DataArtList As Global.System.Web.UI.WebControls.DataGrid
+
+    '''<summary>
+    '''LitFc 控件。
+    '''</summary>
+    '''<remarks>
+    '''自动生成的字段。
+    '''若要进行修改，请将字段声明从设计器文件移到代码隐藏文件。
+    '''</remarks>
+    Protected WithEvents LitFc As Global.System.Web.UI.WebControls.Literal
+
+    '''<summary>
+    '''TextBox1 控件。
+    '''</summary>
+    '''<remarks>
+    '''自动生成的字段。
+    '''若要进行修改，请将字段声明从设计器文件移到代码隐藏文件。
+    '''</remarks>
+    Protected WithEvents TextBox1 As Global.System.Web.UI.WebControls.TextBox
+
+    '''<summary>
+    '''BtnSearch 控件。
+    '''</summary>
+    '''<remarks>
+    '''自动生成的字段。
+    '''若要进行修改，请将字段声明从设计器文件移到代码隐藏文件。
+    '''</remarks>
+    Protected WithEvents BtnSearch As Global.System.Web.UI.WebControls.Button
+
+    '''<summary>
+    '''LiteralScript 控件。
+    '''</summary>
+    '''<remarks>
+    '''自动生成的字段。
+    '''若要进行修改，请将字段声明从设计器文件移到代码隐藏文件。
+    '''</remarks>
+    Protected WithEvents LiteralScript As Global.System.Web.UI.WebControls.Literal
+
+    '''<summary>
+    '''BtnDel 控件。
+    '''</summary>
+    '''<remarks>
+    '''自动生成的字段。
+    '''若要进行修改，请将字段声明从设计器文件移到代码隐藏文件。
+    '''</remarks>
+    Protected WithEvents BtnDel As Global.System.Web.UI.WebControls.Button
+
+    '''<summary>
+    '''BtnExcel 控件。
+    '''</summary>
+    '''<remarks>
+    '''自动生成的字段。
+    '''若要进行修改，请将字段声明从设计器文件移到代码隐藏文件。
+    '''</remarks>
+    Protected WithEvents BtnExcel As Global.System.Web.UI.WebControls.Button
+
+    '''<summary>
+    '''GDIChartImages 控件。
+    '''</summary>
+    '''<remarks>
+    '''自动生成的字段。
+    '''若要进行修改，请将字段声明从设计器文件移到代码隐藏文件。
+    '''</remarks>
+    Protected WithEvents GDIChartImages As Global.SchoolJw.GDIChart
+
+    '''<summary>
+    '''LiteralLink 控件。
+    '''</summary>
+    '''<remarks>
+    '''自动生成的字段。
+    '''若要进行修改，请将字段声明从设计器文件移到代码隐藏文件。
+    '''</remarks>
+    Protected WithEvents LiteralLink As Global.System.Web.UI.WebControls.Literal
+End Class
