@@ -83,8 +83,8 @@ Public Class Index
         If SoftIPf.IndexOf(":") > 0 Then
             SoftIPf = SoftIPf.Substring(0, SoftIPf.IndexOf(":"))
         End If
-        Dim Aip As String = nsoft.TorsaFenGetIP()          '获取本系统的IP地址
-        Dim Amac As String = nsoft.TorsaFenGetMac()
+        Dim Aip As String = nsoft.CareFGetIP()          '获取本系统的IP地址
+        Dim Amac As String = nsoft.CareFGetMac()
         TxtMac.Text = Amac
         TxtSoftIP.Text = Aip
         Dim bttt As String = vbCrLf
