@@ -12,7 +12,7 @@ free_port() {
     while (echo > /dev/tcp/127.0.0.1/$p) 2>/dev/null; do p=$((p + 1)); done
     echo $p
 }
-PORT=$(free_port 18080)
+PORT=$(free_port $((18000 + RANDOM % 4000 * 2)))
 FCGI_PORT=$(free_port $((PORT + 1)))
 SITE="$WORK/site" PORT=$PORT FCGI_PORT=$FCGI_PORT setsid "$ROOT/start.sh" > "$WORK/start.log" 2>&1 &
 HOST=$!
