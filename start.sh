@@ -32,6 +32,7 @@ http {
             fastcgi_pass 127.0.0.1:$FCGI_PORT;
             include /etc/nginx/fastcgi_params;
             fastcgi_param REQUEST_URI \$uri\$is_args\$args;
+            fastcgi_param HTTP_HOST \$http_host;
             fastcgi_param PATH_INFO "";
             fastcgi_param SCRIPT_FILENAME $SITE\$fastcgi_script_name;
             fastcgi_index Default.aspx;

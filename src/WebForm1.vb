@@ -7,7 +7,7 @@ Imports SchoolJwSoft
 ''' <summary>
 ''' Shows the request's host name and the address it resolves to.
 ''' </summary>
-Class WebForm1
+Public Class WebForm1
     Inherits System.Web.UI.Page
 
 #Region " Web Form 设计器生成的代码 "
@@ -39,7 +39,7 @@ Class WebForm1
     Private Sub Button1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button1.Click
         Dim str As String = Request.ServerVariables("http_host").ToLower()
         TextBox1.Text = str
-        str = GetIPbyDomain(str)
+        str = GetIPbyDomain(str.Split(":"c)(0))
         TextBox2.Text = str
     End Sub
 
