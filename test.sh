@@ -16,7 +16,7 @@ PORT=$(free_port $((18000 + RANDOM % 4000 * 2)))
 FCGI_PORT=$(free_port $((PORT + 1)))
 SITE="$WORK/site" PORT=$PORT FCGI_PORT=$FCGI_PORT setsid "$ROOT/start.sh" > "$WORK/start.log" 2>&1 &
 HOST=$!
-trap 'kill -- -$HOST 2>/dev/null; wait $HOST 2>/dev/null; rm -rf "$WORK"' EXIT
+trap 'kill -- -$HOST 2>/dev/null; wait $HOST || true; rm -rf "$WORK"' EXIT
 for i in $(seq 60); do
     curl -s -o /dev/null "http://127.0.0.1:$PORT/admin/Default.aspx" && break
     sleep 1
