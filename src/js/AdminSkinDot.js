@@ -29,3 +29,9 @@ function ShowCalendar(id) {
 function SoftTopParentName(name) {
     (window.parent || window).document.title = name;
 }
+
+// Adds a user chosen in the list to the recipients box (comma separated).
+function addit(id) {
+    var box = document.getElementById("EasyMail_To");
+    box.value = box.value == "" ? id : box.value + "," + id;
+}
