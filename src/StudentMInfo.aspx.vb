@@ -252,7 +252,7 @@ Public Class StudentMInfo
             ISql = ISql & ",UserZZmm='" & StudentDetailInfo(14) & "'"
             ISql = ISql & ",UserPic='" & StudentDetailInfo(15) & "'"
             ISql = ISql & ",WorkPost='" & StudentDetailInfo(16) & "'"
-            ISql = ISql & " Where ID='" & SqlStr(TID) & "'"
+            ISql = ISql & " Where UserID='" & SqlStr(TID) & "'"
             SF = XCSqlOpr(ISql)
             If SF = 0 Then
                 ShowStr = "系统提示 修改" & TeacherSaveInfo(3) & "成功"
