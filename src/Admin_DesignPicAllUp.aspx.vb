@@ -28,4 +28,46 @@ Partial Class Admin_DesignPicAllUp
 
 #End Region
 
+    Private Sub Page_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
+        If Me.Page.IsPostBack = False Then '第一次装载时执行
+            InitPic()
+        End If
+    End Sub
+
+    ' The style row ?ID= (SkyMainFunc.FID): its name, and its picture <FDir>Images/Top.jpg.
+    Private Function InitPic() As String
+        Dim Conn As New OleDb.OleDbConnection(XCSqlCon())
+        Dim Cmd As New OleDb.OleDbCommand()
+        Dim sDs As New DataSet()
+        Dim Jsstr As String = "SkyMainFunc"
+        Conn.Open()
+        Cmd.Connection = Conn
+        Cmd.CommandText = "Select * From " & Jsstr & " Where FID=?"
+        Cmd.Parameters.Add(New OleDb.OleDbParameter("?", Request.QueryString("ID")))
+        Dim Adapter As New OleDb.OleDbDataAdapter(Cmd)
+        Adapter.Fill(sDs, Jsstr)
+        Conn.Close()
+        If sDs.Tables(Jsstr).Rows.Count = 0 Then Return ""
+        Literalinfo.Text = XcIsDBNull(sDs.Tables(Jsstr).Rows(0).Item("FInfo"))
+        TxtPSave.Text = XcIsDBNull(sDs.Tables(Jsstr).Rows(0).Item("FDir")) & "Images/" & "Top.jpg"
+        LiteralImg.Text = "<img Src='" & TxtPSave.Text & "' alt='" & TxtPSave.Text & "' width=595 height=100>"
+        Return TxtPSave.Text
+    End Function
+
+    Private Sub BtnUp_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles BtnUp.Click
+        Dim aa As String = InitPic()
+        If aa = "" OrElse m_file.PostedFile Is Nothing OrElse m_file.PostedFile.ContentLength = 0 Then
+            SkyLog = "请选择风格并选择要上传的图片!"
+            LiteralScript.Text = ShowMessage(SkyLog)
+            Exit Sub
+        End If
+        Try
+            m_file.PostedFile.SaveAs(Server.MapPath(aa))
+            SkyLog = "上传风格图片成功!"
+        Catch ex As Exception
+            SkyLog = "上传风格图片失败!"
+        End Try
+        LiteralScript.Text = ShowMessage(SkyLog)
+    End Sub
+
 End Class

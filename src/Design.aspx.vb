@@ -109,8 +109,6 @@ Public Class Admin_Design
         SName(2) = TxtUserPwd.Text.ToString
         SName(3) = TxtSName.Text.ToString
         SName(4) = TxtPage.Text.ToString
-        Session(SkySpage) = SName(4)  '学校网址
-        Session(SchoolName) = SName(3)
         If RadYes.Checked = True Then SName(5) = "1" Else SName(5) = "0" '是否开放报名
         SName(6) = TxtTel.Text.ToString
         SName(7) = TxtEMail.Text.ToString
@@ -170,6 +168,8 @@ Public Class Admin_Design
                 myTba = mydataset.Tables(SqlTbname).Rows(0).Item(j)
                 Application(myTbc) = myTba
             Next
+            Session(SkySpage) = SName(4)  '学校网址
+            Session(SchoolName) = SName(3)
             SkyLog = "修改系统设置成功!"
             LiteralScript.Text = ShowMessage(SkyLog)
         Else
