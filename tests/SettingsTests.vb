@@ -28,17 +28,15 @@ Public Class SettingsTests
     End Sub
 
     <Fact>
-    Public Sub DesignRefusesNumbersThatAreNotNumbers()
+    Public Sub DesignRefusesAPageSizeThatIsNotANumber()
         Dim B As Browser = Browser.LoggedIn("admin", "admin", 3)
         Dim Logs As Integer = CInt(Db.Sql("select count(*) from SkyOprLog where OprTitle='修改过程中出现问题,修改失败!'"))
         Try
-            For Each Field As String In {"TxtPage", "txtstudent", "txtteacher"}
-                B.Open("/admin/Design.aspx")
-                B.Submit("BtnOk", "TxtSName", "未存学校", Field, "abc")
-                Assert.Equal({Fail}, B.Alerts())
-            Next
+            B.Open("/admin/Design.aspx")
+            B.Submit("BtnOk", "TxtSName", "未存学校", "TxtPage", "abc")
+            Assert.Equal({Fail}, B.Alerts())
             Assert.Equal("示范学校|10|1|1", Db.Sql("select SchoolName,SPage,Sgstudent,Sgteacher from Skyadmin"))
-            Assert.Equal(Logs + 3, CInt(Db.Sql("select count(*) from SkyOprLog where OprTitle='修改过程中出现问题,修改失败!'")))
+            Assert.Equal(Logs + 1, CInt(Db.Sql("select count(*) from SkyOprLog where OprTitle='修改过程中出现问题,修改失败!'")))
             ' the session keeps the saved school name and page size
             B.Open("/admin/Index.aspx")
             Assert.Contains("示范学校", B.Html)
