@@ -45,7 +45,11 @@ Public Class Admin_KillApplication
         Dim process As Diagnostics.Process
         Dim name, name1 As Integer
         For Each process In Diagnostics.Process.GetProcesses()
-            str = process.ToString()
+            Try
+                str = process.ToString()
+            Catch ex As InvalidOperationException
+                Continue For '列举后已经退出的进程(Mono下ToString读其名称时出错)
+            End Try
             name = str.IndexOf("(") + 1
             name1 = str.IndexOf(")")
             str = str.Substring(name, name1 - name)

@@ -17,6 +17,12 @@ function SkySaveDB1() { return SkyConfirm("您确定要填充这一列吗?"); }
 function SkySaveDB2() { return SkyConfirm("您确定要填充这一列吗?"); }
 function SkySaveDB3() { return SkyConfirm("您确定要计算这一列吗?"); }
 function SkySaveDB4() { return SkyConfirm("您确定要计算这一列吗?"); }
+function skyterm1() { return SkyConfirm("您确定要增加这个学期吗?"); }
+function skyterm2() { return SkyConfirm("您确定要修改这个学期吗?"); }
+function SkyDepartMent1() { return SkyConfirm("您确定要增加这个院系吗?"); }
+function SkyDepartMent2() { return SkyConfirm("您确定要修改这个院系吗?"); }
+function SkyPower1() { return SkyConfirm("您确定要增加这个管理员吗?"); }
+function SkyPower2() { return SkyConfirm("您确定要修改这个管理员吗?"); }
 
 // Asks for a date for the text box with this id.
 function ShowCalendar(id) {
