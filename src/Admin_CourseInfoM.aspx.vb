@@ -591,7 +591,7 @@ Public Class Admin_CourseInfoM
         D = 0
         SQL = "" : TimeStr = ""
         For I = 0 To ChkMain.Items.Count - 1
-            If ChkMain.Items(I).Selected = True Then
+            If ChkMain.Items(I).Selected = True And ChkMain.Items(I).Value <> "0" Then
                 D = D + 1
                 VTime(D) = ChkMain.Items(I).Value
                 ' Each SkyCT entry is slot, course code, name, teacher name and room joined by
