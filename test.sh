@@ -5,6 +5,7 @@ set -eu
 ROOT=$(cd "$(dirname "$0")" && pwd)
 dotnet build "$ROOT/src/SchoolJw.vbproj" -nologo -v q
 WORK=$(mktemp -d)
+chmod 755 "$WORK"  # nginx workers (another user) keep large request bodies under it
 mkdir "$WORK/site"
 (cd "$ROOT/src" && tar cf - --exclude=./obj --exclude='./DataBase/*.db' --exclude='./lanvevan.*' --exclude=./DataBase.mdb --exclude=./SqlError.txt .) | tar xf - -C "$WORK/site"
 free_port() {
