@@ -36,20 +36,11 @@ Partial Class Admin_DesignPicAllUp
 
     ' The style row ?ID= (SkyMainFunc.FID): its name, and its picture <FDir>Images/Top.jpg.
     Private Function InitPic() As String
-        Dim Conn As New OleDb.OleDbConnection(XCSqlCon())
-        Dim Cmd As New OleDb.OleDbCommand()
-        Dim sDs As New DataSet()
         Dim Jsstr As String = "SkyMainFunc"
-        Conn.Open()
-        Cmd.Connection = Conn
-        Cmd.CommandText = "Select * From " & Jsstr & " Where FID=?"
-        Cmd.Parameters.Add(New OleDb.OleDbParameter("?", Request.QueryString("ID")))
-        Dim Adapter As New OleDb.OleDbDataAdapter(Cmd)
-        Adapter.Fill(sDs, Jsstr)
-        Conn.Close()
-        If sDs.Tables(Jsstr).Rows.Count = 0 Then Return ""
-        Literalinfo.Text = XcIsDBNull(sDs.Tables(Jsstr).Rows(0).Item("FInfo"))
-        TxtPSave.Text = XcIsDBNull(sDs.Tables(Jsstr).Rows(0).Item("FDir")) & "Images/" & "Top.jpg"
+        Dim Dt As DataTable = CreateDataTableParam("Select * From " & Jsstr & " Where FID=?", Jsstr, Request.QueryString("ID"))
+        If Dt.Rows.Count = 0 Then Return ""
+        Literalinfo.Text = XcIsDBNull(Dt.Rows(0).Item("FInfo"))
+        TxtPSave.Text = XcIsDBNull(Dt.Rows(0).Item("FDir")) & "Images/" & "Top.jpg"
         LiteralImg.Text = "<img Src='" & TxtPSave.Text & "' alt='" & TxtPSave.Text & "' width=595 height=100>"
         Return TxtPSave.Text
     End Function

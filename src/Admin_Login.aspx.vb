@@ -43,11 +43,11 @@ Public Class Login
         Dim Dt As DataTable
         Select Case UserType
             Case 1
-                Dt = LoginDataTable("Select UserID,UserName,SkyClass From SkyStudent Where UserID=? And UserPwd=?", UserID, UserPwd)
+                Dt = CreateDataTableParam("Select UserID,UserName,SkyClass From SkyStudent Where UserID=? And UserPwd=?", "Login", UserID, UserPwd)
             Case 2
-                Dt = LoginDataTable("Select UserID,UserName From SkyTeacher Where UserID=? And UserPwd=?", UserID, UserPwd)
+                Dt = CreateDataTableParam("Select UserID,UserName From SkyTeacher Where UserID=? And UserPwd=?", "Login", UserID, UserPwd)
             Case Else
-                Dt = LoginDataTable("Select UserName As UserID,UserName,UserType From SkyAdminUser Where UserName=? And UserPwd=?", UserID, D.MD5.Encrypt(UserPwd.ToLower(), 16))
+                Dt = CreateDataTableParam("Select UserName As UserID,UserName,UserType From SkyAdminUser Where UserName=? And UserPwd=?", "Login", UserID, D.MD5.Encrypt(UserPwd.ToLower(), 16))
         End Select
         If Dt.Rows.Count = 0 Then
             LiteralScript.Text = ShowMessage("用户名或密码错误,请重新输入！")
@@ -67,21 +67,5 @@ Public Class Login
         If UserType = 3 Then Session(SkyAdminUserType) = XcIsDBNull(Dt.Rows(0)("UserType"))
         Response.Redirect("Index.aspx")
     End Sub
-
-    Private Function LoginDataTable(ByVal Sql As String, ByVal ParamArray Values() As String) As DataTable
-        Dim Conn As New OleDb.OleDbConnection(XCSqlCon())
-        Dim Cmd As New OleDb.OleDbCommand()
-        Dim Ds As New DataSet()
-        Conn.Open()
-        Cmd.Connection = Conn
-        Cmd.CommandText = Sql
-        For Each Value As String In Values
-            Cmd.Parameters.Add(New OleDb.OleDbParameter("?", Value))
-        Next
-        Dim Adapter As New OleDb.OleDbDataAdapter(Cmd)
-        Adapter.Fill(Ds, "Login")
-        Conn.Close()
-        Return Ds.Tables("Login")
-    End Function
 
 End Class

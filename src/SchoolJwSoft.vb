@@ -302,6 +302,23 @@ Public Class SchoolJwSoft
         myConn.Dispose()
     End Function
 
+    '带参数的查询: SQL中的 ? 依次取Values中的值
+    Public Function CreateDataTableParam(ByVal strSQL As String, ByVal TableName As String, ByVal ParamArray Values() As String) As DataTable
+        Dim myConn As New OleDbConnection(XCSqlCon())
+        Dim myCmd As New OleDbCommand()
+        Dim myDataSet As New DataSet()
+        myConn.Open()
+        myCmd.Connection = myConn
+        myCmd.CommandText = strSQL
+        For Each Value As String In Values
+            myCmd.Parameters.Add(New OleDbParameter("?", Value))
+        Next
+        Dim myDataAdapter As New OleDbDataAdapter(myCmd)
+        myDataAdapter.Fill(myDataSet, TableName)
+        myConn.Close()
+        Return myDataSet.Tables(TableName)
+    End Function
+
     Public Function XCSqlOpr(ByVal Strsql As String) As Integer
         Try
             Dim myConn As OleDbConnection

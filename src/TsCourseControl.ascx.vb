@@ -8,24 +8,14 @@ Public Class TsCourseControl
     '页面的Page_Load先于本控件的Load调用它, 所以在这里生成表格
     Public Sub GetClassCouser(ByVal TermIDInfo As String, ByVal Mdid As String)
         Dim Jw As SchoolJwSoft = CType(Page, SchoolJwSoft)
-        Dim Conn As New OleDb.OleDbConnection(Jw.XCSqlCon())
-        Dim Cmd As New OleDb.OleDbCommand()
-        Dim Ds As New DataSet()
-        Conn.Open()
-        Cmd.Connection = Conn
-        Cmd.CommandText = "Select SkyCT From SkyCourse Where SkyTerm=? And SkyClass=? Order by ID Asc"
-        Cmd.Parameters.Add(New OleDb.OleDbParameter("?", TermIDInfo))
-        Cmd.Parameters.Add(New OleDb.OleDbParameter("?", Mdid))
-        Dim Adapter As New OleDb.OleDbDataAdapter(Cmd)
-        Adapter.Fill(Ds, "SkyCourse")
-        Conn.Close()
+        Dim Dt As DataTable = Jw.CreateDataTableParam("Select SkyCT From SkyCourse Where SkyTerm=? And SkyClass=? Order by ID Asc", "SkyCourse", TermIDInfo, Mdid)
 
         '每一项: 节次代码(星期+第几节)!课程编号!课程名称!教师!教室
         Dim Cell(7, 8) As String
         Dim R As DataRow
         Dim Entry, F() As String
         Dim I, J As Integer
-        For Each R In Ds.Tables("SkyCourse").Rows
+        For Each R In Dt.Rows
             For Each Entry In (R("SkyCT") & "").Split(Jw.SkyCourseD)
                 F = Entry.Split(Jw.SkyCourseX)
                 If F.Length >= 5 AndAlso F(0).Length = 2 Then
