@@ -7,7 +7,7 @@ ROOT=$(cd "$(dirname "$0")" && pwd)
 SITE=$(cd "${SITE:-$ROOT/src}" && pwd)
 PORT=${PORT:-8080}
 FCGI_PORT=${FCGI_PORT:-9000}
-RUN=$SITE/../.run-$PORT
+RUN=$(dirname "$SITE")/.run-$PORT
 [ -f "$SITE/bin/SchoolJw.dll" ] || dotnet build "$ROOT/src/SchoolJw.vbproj" -o "$SITE/bin"
 [ -f "$SITE/DataBase/SchoolJw.db" ] || sqlite3 "$SITE/DataBase/SchoolJw.db" < "$SITE/DataBase/SchoolJw.sql"
 mkdir -p "$RUN/tmp"
