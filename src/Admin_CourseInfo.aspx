@@ -17,7 +17,7 @@
 <tr><td>课程描述:</td><td><asp:TextBox ID="TxtNote" TextMode="MultiLine" runat="server" /></td></tr>
 </table>
 <asp:Button ID="BtnOk" Text="保存课程" runat="server" />
-<asp:Literal ID="LiteralScript" runat="server" />
+<asp:Literal ID="LiteralScript" EnableViewState="False" runat="server" />
 </form>
 </body>
 </html>

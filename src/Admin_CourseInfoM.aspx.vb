@@ -108,6 +108,7 @@ Public Class Admin_CourseInfoM
             vDid = XcIsDBNull(Dt.Rows(0).Item("UserID"))
 
             Drp = DropTeacher : Drp.ClearSelection()
+            If Drp.Items.FindByValue(vDid) Is Nothing Then Drp.Items.Add(New ListItem(XcIsDBNull(Dt.Rows(0).Item("UserName")), vDid))
             For i4 = 0 To Drp.Items.Count - 1
                 If Drp.Items(i4).Value = vDid Then
                     Drp.Items(i4).Selected = True : Exit For

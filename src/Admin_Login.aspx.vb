@@ -55,7 +55,7 @@ Public Class Login
         End If
 
         Dim Admin As DataTable = CreateDataTable("Select * From Skyadmin", "Skyadmin")
-        Dim Term As DataTable = CreateDataTable("Select * From SkyTerm Where SkyMain=1", "SkyTerm")
+        Dim Term As DataTable = CreateDataTable("Select * From SkyTerm Order by SkyMain Desc,ShowID Asc", "SkyTerm")
         Session(SchoolName) = XcIsDBNull(Admin.Rows(0)("SchoolName"))
         Session(SkySpage) = XcIsDBNull(Admin.Rows(0)("SPage"))
         Session(SkyTermIDInfo) = XcIsDBNull(Term.Rows(0)("ID"))
@@ -63,6 +63,7 @@ Public Class Login
         Session(SkyUserID) = XcIsDBNull(Dt.Rows(0)("UserID"))
         Session(SkyUserName) = XcIsDBNull(Dt.Rows(0)("UserName"))
         Session(SkyUserType) = UserType
+        Session(SkySoftName) = MainTitle
         If UserType = 1 Then Session(SkyClassID) = XcIsDBNull(Dt.Rows(0)("SkyClass"))
         If UserType = 3 Then Session(SkyAdminUserType) = XcIsDBNull(Dt.Rows(0)("UserType"))
         Response.Redirect("Index.aspx")

@@ -239,6 +239,7 @@ Public Class Admin_StudentInfo
             SqlInsert = "Update " & TabName & " Set "
             '----------------------------------------------------------------------------------------------
             SqlInsert = SqlInsert + " SkyDepart='" & StudentInfo(1).Replace("'", "''") & "'"
+            SqlInsert = SqlInsert + ",SkyClass='" & StudentInfo(2).Replace("'", "''") & "'"
             SqlInsert = SqlInsert + ",UserID='" & StudentInfo(3).Replace("'", "''") & "'"
             SqlInsert = SqlInsert + ",UserPwd='" & StudentInfo2(1).Replace("'", "''") & "'"
             SqlInsert = SqlInsert + ",UserName='" & StudentInfo2(2).Replace("'", "''") & "'"

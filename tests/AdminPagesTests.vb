@@ -203,7 +203,8 @@ Public Class AdminPagesTests
         Assert.Equal(Ok & "备份数据成功！", B.Alerts().Single())
         Assert.Contains("文件备份时间：", B.Html)
         Assert.Contains("<a href='DataBase.mdb' target='target'>〖下载〗</a>", B.Html)
-        Assert.Equal("SQLite format 3", System.Text.Encoding.ASCII.GetString(System.IO.File.ReadAllBytes(Copy), 0, 15))
+        Dim Download As Byte() = B.Client.GetByteArrayAsync(New Uri(B.Url, "DataBase.mdb")).Result
+        Assert.Equal("SQLite format 3", System.Text.Encoding.ASCII.GetString(Download, 0, 15))
     End Sub
 
     <Fact>

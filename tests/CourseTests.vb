@@ -37,7 +37,7 @@ Public Class CourseTests
         B.PostBack("DrpHow", "", "DrpHow", "3")
         Dim Pairs As List(Of String) = Ticked(B).SelectMany(Function(K) {K, Nothing}).ToList()
         Assert.Equal(6, Pairs.Count)
-        Pairs.AddRange({"ChkMain$0", "11", "ChkMain$1", "12", "ChkMain$18", "33", "TxtCName", "高等数学", "TxtNote", "Note", "DrpRoom", "R7", "DropTerm", "1"})
+        Pairs.AddRange({"ChkMain$0", "on", "ChkMain$1", "on", "ChkMain$18", "on", "TxtCName", "高等数学", "TxtNote", "Note", "DrpRoom", "R7", "DropTerm", "1"})
         B.Submit("BtnOk", Pairs.ToArray())
         Assert.Contains("教务管理系统提示您:增加课程成功", B.Alerts())
         Assert.Equal("T7a0042|高等数学|note|张a|1|D7|C7a|R7|3|" & Entries("T7a0042", "高等数学", "a", "11", "12", "33"),
@@ -55,14 +55,16 @@ Public Class CourseTests
         Assert.Equal({"教务管理系统提示您:请选择开课的学期等信息"}, B.Alerts())
         ' Two free periods picked; untick one and tick the teacher's taken period 11, which does not count.
         B.PostBack("DrpHow", "", "DrpHow", "2", "DropTerm", "1")
-        B.Submit("BtnOk", Ticked(B)(0), Nothing, "ChkMain$0", "0", "TxtCName", "语文")
+        B.Submit("BtnOk", Ticked(B)(0), Nothing, "ChkMain$0", "on", "TxtCName", "语文")
         Assert.Equal({"教务管理系统提示您:请开课的节数和课时数量不符\n或者您选择了已经开课的课时了!"}, B.Alerts())
         Assert.Equal("1", Db.Sql("Select Count(*) From SkyCourse Where UserID='T7b'"))
     End Sub
 
+    ''' <summary>The teacher is of another department (D7X) than the class and the course's SkyDID.</summary>
     <Fact>
-    Public Sub AdminEditsCourseAndATakenPeriodIsLeftOut()
+    Public Sub AdminEditsCrossDepartmentCourseAndATakenPeriodIsLeftOut()
         Setup("c")
+        Db.Sql("Update SkyTeacher Set SkyDepart='D7X' Where UserID='T7c'")
         Dim Id As String = Db.Sql("Insert Into SkyCourse(SkyCID,SkyCName,SkyCNote,UserID,UserName,SkyTerm,SkyDID,SkyClass,SkyRoom,SkyCT,SkyCHow) Values('T7c0042','高等数学','n','T7c','张c','1','D7','C7c','R7','" &
                                   Entries("T7c0042", "高等数学", "c", "11", "12", "33") & "',3);" &
                                   "Insert Into SkyCourse(SkyCID,SkyCName,UserID,UserName,SkyTerm,SkyDID,SkyClass,SkyRoom,SkyCT,SkyCHow) Values('T7c0043','体育','T7c','张c','1','D7','C7c','R7','" &
@@ -73,11 +75,13 @@ Public Class CourseTests
         Assert.Equal("T7c0042", F("TxtAddNum"))
         Assert.Equal("3", F("DrpHow"))
         Assert.True(F.ContainsKey("ChkMain$0") And F.ContainsKey("ChkMain$18"))
+        Assert.Contains("disabled=""disabled"" id=""DropTeacher""", B.Html)
+        Assert.Contains("<option selected=""selected"" value=""T7c"">张c</option>", B.Html)
         ' Untick 33, tick 35 and the taken 14 (体育): three free periods, so it saves without 14.
-        B.Submit("BtnOk", "TxtCName", "高等数学A", "ChkMain$18", Nothing, "ChkMain$20", "35", "ChkMain$3", "0")
+        B.Submit("BtnOk", "TxtCName", "高等数学A", "ChkMain$18", Nothing, "ChkMain$20", "on", "ChkMain$3", "on")
         Assert.Contains("教务管理系统提示您:修改课程成功", B.Alerts())
-        Assert.Equal("高等数学A|3|" & Entries("T7c0042", "高等数学A", "c", "11", "12", "35"),
-                     Db.Sql("Select SkyCName,SkyCHow,SkyCT From SkyCourse Where ID=" & Id))
+        Assert.Equal("T7c|高等数学A|3|" & Entries("T7c0042", "高等数学A", "c", "11", "12", "35"),
+                     Db.Sql("Select UserID,SkyCName,SkyCHow,SkyCT From SkyCourse Where ID=" & Id))
     End Sub
 
     <Fact>

@@ -13,7 +13,19 @@ Public Class LoginTests
             Assert.Contains(Login(3), B.Html)
             Assert.Contains("示范学校", B.Html)
             Assert.Contains("2024-2025学年第一学期", B.Html)
+            Assert.Contains("软件:</td><td>教务管理系统</td>", B.Html)
         Next
+    End Sub
+
+    <Fact>
+    Public Sub LoginWithNoCurrentTermTakesTheFirstTerm()
+        Dim Current As String = Db.Sql("Select Group_Concat(ID) From SkyTerm Where SkyMain=1")
+        Db.Sql("Update SkyTerm Set SkyMain=0")
+        Try
+            Assert.Contains("学期:</td><td>2024-2025学年第一学期</td>", Browser.LoggedIn("admin", "admin", 3).Html)
+        Finally
+            Db.Sql("Update SkyTerm Set SkyMain=1 Where ID In (" & Current & ")")
+        End Try
     End Sub
 
     <Fact>

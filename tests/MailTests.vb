@@ -39,6 +39,9 @@ Public Class MailTests
         Assert.Equal("2|T10a|1|S10a|周五下午|0" & vbLf & "2|T10a|1|S10b|周五下午|0",
                      Db.Sql("select SkyFromT,SkyFrom,SkyTot,SkyTo,SkyInfo,SkyRead from SkyEmail where SkyName='家长会10' order by ID"))
         Assert.Contains("批量发送信息", Db.Sql("select OprTitle from SkyOprLog where UserID='T10a'"))
+        Send(B, "/admin/BoxIn.aspx", "S10a", "")
+        Assert.Equal(Tip & "发送内部信息提示\n共发送信息〖1〗条\n成功发送〖0〗条\n失败发送〖1〗条\n您可能没有写发送标题或内容！", B.Alerts().Single())
+        Assert.Equal("2", Db.Sql("select count(*) from SkyEmail where SkyFrom='T10a'"))
     End Sub
 
     <Fact>

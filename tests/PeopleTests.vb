@@ -28,7 +28,7 @@ Public Class PeopleTests
         Dim B As Browser = Browser.LoggedIn("admin", "admin", 3)
         B.Open("/admin/Admin_TeacherInfo.aspx?ID=" & ID)
         Assert.Contains("readonly=""ReadOnly"" name=""TxtAddNum""", B.Html)
-        Assert.Contains("id=""DrpSearch"" class=""aspNetDisabled""", B.Html)
+        Assert.Contains("disabled=""disabled"" id=""DrpSearch""", B.Html)
         Assert.Contains("value=""确认修改""", B.Html)
         Assert.Equal("王老师", B.FormFields()("TextBox2"))
         B.Submit("BtnOk", "TextBox4", "男")
@@ -87,13 +87,17 @@ Public Class PeopleTests
     <Fact>
     Public Sub AdministratorEditsStudentGivenById()
         Dim ID As String = Seed("insert into SkyStudent(SkyDepart,SkyClass,UserID,UserPwd,UserName,UserTel) values('T6D','6601','66010002','p','小红','1')")
+        Db.Sql("insert into SkyClass(SkyDID,SkyCID,SkyCName) values('T6D','6602','七班')")
         Dim B As Browser = Browser.LoggedIn("admin", "admin", 3)
         B.Open("/admin/Admin_StudentInfo.aspx?ID=" & ID)
         Assert.Contains("value=""确认修改""", B.Html)
         Assert.Contains("<option selected=""selected"" value=""6601"">", B.Html)
-        B.Submit("BtnOk", "TextBox6", "13900000000")
-        Assert.Equal({Ok & "修改66010002成功"}, B.Alerts())
-        Assert.Equal("T6D|6601|小红|13900000000", Db.Sql("select SkyDepart,SkyClass,UserName,UserTel from SkyStudent where ID=" & ID))
+        ' Another class gives the number its prefix; the number is then completed.
+        B.PostBack("DrpBj", "", "DrpBj", "6602")
+        Assert.Equal("6602", B.FormFields()("TxtAddNum"))
+        B.Submit("BtnOk", "TxtAddNum", "66020002", "TextBox6", "13900000000")
+        Assert.Equal({Ok & "修改66020002成功"}, B.Alerts())
+        Assert.Equal("T6D|6602|66020002|小红|13900000000", Db.Sql("select SkyDepart,SkyClass,UserID,UserName,UserTel from SkyStudent where ID=" & ID))
     End Sub
 
     <Fact>
@@ -116,7 +120,7 @@ Public Class PeopleTests
         Seed("insert into SkyStudent(SkyDepart,SkyClass,UserID,UserPwd,UserName,UserTel) values('T6D','6601','66010004','sp','小刚','1')")
         Dim B As Browser = Browser.LoggedIn("66010004", "sp", 1)
         B.Open("/admin/StudentMInfo.aspx")
-        Assert.Contains("id=""DrpBj"" class=""aspNetDisabled""", B.Html)
+        Assert.Contains("disabled=""disabled"" id=""DrpBj""", B.Html)
         Assert.Equal("小刚", B.FormFields()("TextBox2"))
         B.Submit("BtnOk", "TextBox6", "13800000000")
         Assert.Equal({Ok & "修改66010004成功"}, B.Alerts())

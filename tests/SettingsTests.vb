@@ -20,7 +20,7 @@ Public Class SettingsTests
             B.Open("/admin/Index.aspx")
             Assert.Contains("设置学校", B.Html)
             B.Open("/admin/Design.aspx")
-            Assert.Contains("name=""ChkSelect$1"" value=""2""", B.Html)
+            Assert.Contains("name=""ChkSelect$1"" />", B.Html)
             Assert.Contains("id=""RadNo"" type=""radio"" name=""Sreg"" value=""RadNo"" checked=""checked""", B.Html)
         Finally
             Db.Sql(SeedAdmin)
