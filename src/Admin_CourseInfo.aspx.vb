@@ -123,6 +123,7 @@ Public Class Admin_CourseInfo
         '选择不同的组合,显示不同的班级
         Dim did As String = DrpSearch.Items(DrpSearch.SelectedIndex).Value.Trim
         InitClass(did)
+        InitCourseTable() '班级已回到请选择, 课程表随之停用
     End Sub
 
     '初始化班级
@@ -196,6 +197,7 @@ Public Class Admin_CourseInfo
         '选择不同的院系,显示不同的教师
         Dim did As String = DrpYx.Items(DrpYx.SelectedIndex).Value.Trim
         InitTeacher(did)
+        InitCourseTable() '教师已回到请选择, 课程表随之停用
     End Sub
 
     Private Sub DropTeacher_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles DropTeacher.SelectedIndexChanged
@@ -259,6 +261,7 @@ Public Class Admin_CourseInfo
     End Sub
     '初始化课程表的时间
     Private Sub InitCourseTable()
+        InitWeek() '先恢复课程表, 清掉上一个教师或班级留下的标记
         Dim ArrT(10) As String '数组,放置参数
         ArrT(1) = DropTeacher.Items(DropTeacher.SelectedIndex).Value.Trim '教师ID
         ArrT(2) = DrpBj.Items(DrpBj.SelectedIndex).Value.Trim '班级ID
@@ -325,8 +328,8 @@ Judge3:
                         If ChkMain.Items(J).Value = Tstr Then
                             '找到对应的数字了
                             ChkMain.Items(J).Value = "0"
-                            Tsql = "<Font Color='#FF0000' title='课程名称:" & 分解2(2) & "|课程编号:" & _
-                            分解2(1) & "|开课教师:" & 分解2(3) & "'>"
+                            Tsql = "<Font Color='#FF0000' title='课程名称:" & HtmlText(分解2(2)) & "|课程编号:" & _
+                            HtmlText(分解2(1)) & "|开课教师:" & HtmlText(分解2(3)) & "'>"
                             Tsql = Tsql & gotTopic(分解2(2), 8) & "</Font>"
                             ChkMain.Items(J).Text = Tsql
                         End If
@@ -348,8 +351,8 @@ Judge3:
                         If ChkMain.Items(J).Value = Tstr Then
                             '找到对应的数字了
                             ChkMain.Items(J).Value = "0"
-                            Tsql = "<Font Color='#0000FF' title='课程名称:" & 分解4(2) & "|课程编号:" & _
-                            分解4(1) & "|开课教师:" & 分解4(3) & "'>"
+                            Tsql = "<Font Color='#0000FF' title='课程名称:" & HtmlText(分解4(2)) & "|课程编号:" & _
+                            HtmlText(分解4(1)) & "|开课教师:" & HtmlText(分解4(3)) & "'>"
                             Tsql = Tsql & gotTopic(分解4(2), 8) & "</Font>"
                             ChkMain.Items(J).Text = Tsql
                         End If
@@ -460,7 +463,7 @@ Judge3:
         Dim ArrSql(20) As String '放置数字的数组
         ArrSql(1) = TxtAddNum.Text.ToString '课程编号
         ArrSql(2) = TxtCName.Text.ToString '课程名称
-        ArrSql(3) = TxtNote.Text.ToLower  '课程描述
+        ArrSql(3) = TxtNote.Text.ToString  '课程描述
         ArrSql(4) = DropTeacher.Items(DropTeacher.SelectedIndex).Value.ToString '教师编号
         ArrSql(5) = DropTeacher.Items(DropTeacher.SelectedIndex).Text.ToString '教师名称
         ArrSql(6) = DropTerm.Items(DropTerm.SelectedIndex).Value.ToString '主学期编号
@@ -504,4 +507,9 @@ Judge3:
         End If
 
     End Sub
+
+    '标题属性用单引号括起, 所以撇号也要编码
+    Private Function HtmlText(ByVal Value As String) As String
+        Return HttpUtility.HtmlEncode(Value).Replace("'", "&#39;")
+    End Function
 End Class

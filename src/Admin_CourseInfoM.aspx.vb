@@ -242,6 +242,7 @@ Public Class Admin_CourseInfoM
         Dim SELValue As String
         SELValue = DrpSearch.Items(DrpSearch.SelectedIndex).Value.Trim
         InitClass(SELValue)
+        InitCourseTable() '班级已回到请选择, 课程表随之停用
     End Sub
 
     Private Function InitClass(ByVal did As String)
@@ -370,6 +371,7 @@ Public Class Admin_CourseInfoM
     ''' a teacher and a class the grid is disabled, which BtnOk_Click checks.
     ''' </summary>
     Private Sub InitCourseTable()
+        InitWeek() '先恢复课程表, 清掉上一个班级留下的标记
         Dim TeachBj(10) As String
         TeachBj(1) = DropTeacher.Items(DropTeacher.SelectedIndex).Value.Trim '老师
         TeachBj(2) = DrpBj.Items(DrpBj.SelectedIndex).Value.Trim '班级
@@ -575,8 +577,7 @@ Public Class Admin_CourseInfoM
         ' This is the row ID set at load, not the course code in TxtAddNum.Text.
         Dim vCID As String = TxtAddNum.ToolTip.ToLower
         RaerCourse(2) = TxtCName.Text.ToString
-        ' The note is saved in lower case.
-        RaerCourse(3) = TxtNote.Text.ToLower
+        RaerCourse(3) = TxtNote.Text.ToString
         RaerCourse(4) = DropTeacher.Items(DropTeacher.SelectedIndex).Value.ToString
         RaerCourse(5) = DropTeacher.Items(DropTeacher.SelectedIndex).Text.ToString
         RaerCourse(6) = DropTerm.Items(DropTerm.SelectedIndex).Value.ToString

@@ -38,6 +38,7 @@ Public Class Admin_DataBase
     Const JET_3X As Integer = 4
     Private Sub Page_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
      If Not Page.IsPostBack Then Sql2008()
+        If Page.IsPostBack Then MustAdminGL() '回发时同样验证后台管理权限
         If Not Page.IsPostBack Then
             IsUserUOK()
             Me.btncsh.Attributes.Add("onclick", "return SkyDBConfig();")
@@ -61,8 +62,8 @@ Public Class Admin_DataBase
     End Function
 
     Public Function CreateDataSet1(ByVal strSQL As String, ByVal TableName As String) As DataSet
+        Dim dbconnect As OleDbConnection = New OleDbConnection()
         Try
-            Dim dbconnect As OleDbConnection = New OleDbConnection()
             Dim dbcommand As OleDbCommand = New OleDbCommand()
             Dim dbadapter As OleDbDataAdapter
             Dim mydataset As DataSet
@@ -80,6 +81,8 @@ Public Class Admin_DataBase
             dbconnect.Dispose()
         Catch ex As Exception
             LiteralScript.Text = ShowMessage(ex.ToString.Replace(Chr(13), "").Replace(Chr(9), "").Replace(Chr(10), ""))
+        Finally
+            dbconnect.Close()
         End Try
     End Function
     '=== 删除调用子程序开始 ===========================================
@@ -121,7 +124,7 @@ Public Class Admin_DataBase
         SearchStr(8) = "Delete From SkyClass"
         dvI = 1
         Do
-            dvC = XCSqlOpr(SearchStr(dvI))
+            dvC += XCSqlOpr(SearchStr(dvI)) '任一条失败都不算成功
             dvI += 1
         Loop Until dvI > 8
         If dvC = 0 Then

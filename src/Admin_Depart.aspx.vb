@@ -39,6 +39,7 @@ Public Class Admin_Depart
 
     Private Sub Page_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
      If Not Page.IsPostBack Then Sql2008()
+        If Page.IsPostBack Then MustAdminGL() '回发时同样验证后台管理权限
         If Not Page.IsPostBack Then
             JwcLogin()
             MustAdminGL()             '后台管理权限

@@ -12,6 +12,7 @@ Partial Public Class Admin_Power : Inherits SchoolJwSoft
     Private Sub Page_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
 
         If Me.Page.IsPostBack = False Then Call Sql2008()
+        If Me.Page.IsPostBack Then Call MustAdminGL() '回发时同样验证登录和权限
         If Me.Page.IsPostBack = False Then
             Call JwcLogin() '用户是否有效登录验证
             Call MustAdminGL() '权限验证

@@ -60,6 +60,7 @@ Public Class Admin_StudentInfo
         If Not Page.IsPostBack Then
             Sql2008()
         End If
+        If Page.IsPostBack Then JwcLogin() '回发时同样验证登录
         If Not Page.IsPostBack Then
             JwcLogin()
 
@@ -182,7 +183,7 @@ Public Class Admin_StudentInfo
             LiteralScript.Text = ShowMessage("必须选择学生班级等信息")
             Exit Sub
         End If
-        If StudentInfo(3).Length < 7 Then
+        If StudentInfo(3).Length < 8 Then
             LiteralScript.Text = ShowMessage("学生编号必须是8位")
             Exit Sub
         End If
@@ -271,7 +272,7 @@ Public Class Admin_StudentInfo
                 ChkResult = "系统提示 修改" & StudentInfo(3) & "成功"
             Else
                 ChkResult = "系统提示 修改" & StudentInfo(3) & "失败"
-                Response.Write(SqlInsert)
+                Response.Write(Server.HtmlEncode(SqlInsert))
                 Response.End()
 
             End If

@@ -52,6 +52,7 @@ Public Class TeacherInfoM
         If Me.Page.IsPostBack = False Then
             Sql2008()
         End If
+        If Me.Page.IsPostBack Then JwcLogin() '回发时同样验证登录
         If Me.Page.IsPostBack = False Then
             JwcLogin()
             If Session(SkyUserType) = 3 Then
@@ -153,7 +154,7 @@ Public Class TeacherInfoM
         oneteacher(1) = DrpSearch.Items(DrpSearch.SelectedIndex).Value '院系
         oneteacher(2) = TxtByxx.Text.Trim '随便输入的
         oneteacher(3) = TxtAddNum.Text.ToString.Trim(Chr(0))
-        If oneteacher(3).Length < 7 Then
+        If oneteacher(3).Length < 8 Then
             LiteralScript.Text = ShowMessage("教师编号必须是8位")
             Exit Sub
         End If
@@ -214,7 +215,7 @@ Public Class TeacherInfoM
                 result = "系统提示 修改" & oneteacher(3) & "成功"
             Else
                 result = "系统提示 修改" & oneteacher(3) & "失败"
-                Response.Write(dbopr)
+                Response.Write(Server.HtmlEncode(dbopr))
                 Response.End()
             End If
         Else '增加教师信息
@@ -230,7 +231,7 @@ Public Class TeacherInfoM
                 result = "系统提示 增加" & oneteacher(3) & "成功"
             Else
                 result = "系统提示 增加" & oneteacher(3) & "失败"
-                Response.Write(dbopr)
+                Response.Write(Server.HtmlEncode(dbopr))
                 Response.End()
             End If
         End If

@@ -121,7 +121,7 @@ Public Class Admin_TeacherInfo
         TeacherInfo(1) = DrpSearch.Items(DrpSearch.SelectedIndex).Value.Replace("'", "''") '部门编号
         TeacherInfo(2) = TxtByxx.Text.Trim.Replace("'", "''") '班级 毕业学校
         TeacherInfo(3) = TxtAddNum.Text.ToString.Trim(Chr(0)).Replace("'", "''") '学号 教师编号
-        If TeacherInfo(3).Length < 7 Then
+        If TeacherInfo(3).Length < 8 Then
             LiteralScript.Text = ShowMessage("教师编号必须是8位")
             Exit Sub
         End If
@@ -193,7 +193,7 @@ Public Class Admin_TeacherInfo
                 SkyInfo = "系统提示 修改" & TeacherInfo(3) & "成功"
             Else
                 SkyInfo = "系统提示 修改" & TeacherInfo(3) & "失败"
-                Response.Write(SqlUpdate)
+                Response.Write(Server.HtmlEncode(SqlUpdate))
                 Response.End()
             End If
         Else '新增入库
@@ -230,7 +230,7 @@ Public Class Admin_TeacherInfo
                 SkyInfo = "系统提示 增加" & TeacherInfo(3) & "成功"
             Else
                 SkyInfo = "系统提示 增加" & TeacherInfo(3) & "失败"
-                Response.Write(SqlInsert)
+                Response.Write(Server.HtmlEncode(SqlInsert))
                 Response.End()
             End If
         End If

@@ -32,6 +32,7 @@ Public Class BoxIn
         If Page.IsPostBack = False Then
             Sql2008()
         End If
+        If Page.IsPostBack Then Call JwcLogin() '回发时同样验证登录
         If Page.IsPostBack = False Then
             Call JwcLogin()
             Call InitUser()
@@ -93,7 +94,7 @@ Public Class BoxIn
                 SField = SField & aStr(2) & "','" & aStr(3) & "'," & aUserType & ",'" & aUserID & "',"
                 SField = SField & aSkyTot & ",'" & aArryStr(i) & "','" & aStr(4) & "')"
                 aResult = XCSqlOpr(SField)
-                If aResult = 0 Then aSuccess = aSuccess + 1 Else aError = aError + 1 : Response.Write(SField)
+                If aResult = 0 Then aSuccess = aSuccess + 1 Else aError = aError + 1 : Response.Write(Server.HtmlEncode(SField))
             Next
 
             msg = "发送内部信息提示\n" & "共发送信息〖" & CInt(aSuccess + aError) & "〗条\n"

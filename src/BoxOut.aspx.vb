@@ -32,6 +32,7 @@ Public Class BoxOut
         If Page.IsPostBack = False Then
             Sql2008()
         End If
+        If Page.IsPostBack Then Call JwcLogin() '回发时同样验证登录
         If Page.IsPostBack = False Then
             Call JwcLogin()
             ShowFpage()

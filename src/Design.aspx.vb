@@ -45,6 +45,7 @@ Public Class Admin_Design
 
     Private Sub Page_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         If Not Page.IsPostBack Then Sql2008()
+        If Page.IsPostBack Then MustAdminGL() '回发时同样验证后台管理权限
         If Not Page.IsPostBack Then
             JwcLogin()
             MustAdminGL()
@@ -92,7 +93,7 @@ Public Class Admin_Design
             Dim myCheckbox() As String
             myCheckbox = myRegVal.Split(CChar("|"))
             For i As Integer = 0 To ChkSelect.Items.Count - 1
-                If myCheckbox(i) = "0" Then
+                If i > UBound(myCheckbox) OrElse myCheckbox(i) = "0" Then '新加的模块还没有标志, 按不选
                     ChkSelect.Items(i).Selected = False
                 Else
                     ChkSelect.Items(i).Selected = True
@@ -165,7 +166,7 @@ Public Class Admin_Design
             mydataset = CreateDataSet(mySQLSTR, SqlTbname)
             For j = 0 To mydataset.Tables(SqlTbname).Columns.Count - 1
                 myTbc = mydataset.Tables(SqlTbname).Columns(j).ToString
-                myTba = mydataset.Tables(SqlTbname).Rows(0).Item(j)
+                myTba = mydataset.Tables(SqlTbname).Rows(0).Item(j).ToString
                 Application(myTbc) = myTba
             Next
             Session(SkySpage) = SName(4)  '学校网址

@@ -46,6 +46,9 @@ Public Class DisplayEmail
         aDs = New DataSet
         aDs = CreateDataSet(aStrSql, aTable)
         If aDs.Tables(aTable).Rows.Count <> 0 Then
+            Dim aRow As DataRow = aDs.Tables(aTable).Rows(0)
+            '只有发件人或收件人可以查看
+            If Not ((aRow("SkyFromT").ToString = aUserType And LCase(aRow("SkyFrom").ToString) = LCase(aUserID)) Or (aRow("SkyToT").ToString = aUserType And LCase(aRow("SkyTo").ToString) = LCase(aUserID))) Then Exit Sub
             Literal1.Text = CStr(aDs.Tables(aTable).Rows(0).Item("skyName"))
             Literal2.Text = CStr(aDs.Tables(aTable).Rows(0).Item("skyTime"))
             Literal3.Text = CStr(aDs.Tables(aTable).Rows(0).Item("skyFrom"))

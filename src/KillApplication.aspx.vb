@@ -48,12 +48,14 @@ Public Class Admin_KillApplication
             Try
                 str = process.ToString()
             Catch ex As InvalidOperationException
+                process.Dispose()
                 Continue For '列举后已经退出的进程(Mono下ToString读其名称时出错)
             End Try
             name = str.IndexOf("(") + 1
             name1 = str.IndexOf(")")
             str = str.Substring(name, name1 - name)
             al.Add(str)
+            process.Dispose()
 
         Next process
         DrpList.DataSource = al
@@ -62,6 +64,7 @@ Public Class Admin_KillApplication
 
     Private Sub BtnDel_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles BtnDel.Click
         'This code takes the name of the process and stops the process.
+        If DrpList.SelectedItem Is Nothing Then Exit Sub '还没有列出进程
         KillProc(DrpList.SelectedItem.Text.ToString)
     End Sub
 
@@ -72,6 +75,7 @@ Public Class Admin_KillApplication
                 If Not MyProcess.CloseMainWindow() Then
                     MyProcess.Kill()
                 End If
+                MyProcess.Dispose()
             Next
             LitMsg.Text = DrpList.SelectedItem.Text.ToString() & " 已经被杀死."
         Catch ex As Exception

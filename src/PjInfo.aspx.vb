@@ -51,6 +51,7 @@ Public Class PjInfo
         If Page.IsPostBack = False Then
             Call Sql2008()
         End If
+        If Page.IsPostBack Then Call JwcLogin() '回发时同样验证登录
         If Page.IsPostBack = False Then
             Call JwcLogin()
             Call ShowFpage()
@@ -167,7 +168,7 @@ Public Class PjInfo
             RadID = "rad" & RadArray(i)
             ShowID = SkyReplaceBad(Request.Form(RadID))
             tmpStr = tmpStr & ShowID.ToString & "*"
-            IDNo = IDNo + CInt(ShowID)
+            IDNo = IDNo + CInt(Val(ShowID)) '未选的题按0分
         Next
         ShowFen = IDNo.ToString
 
@@ -186,7 +187,7 @@ Public Class PjInfo
         Array(10) = Session(SkyUserType)
 
         ''''''''''
-      IDNo = 0
+      IDNo = CreateDataTableParam("Select Count(*) From " & TName & " Where SkyCID=? And InUserID=? And InUserType=?", TName, Array(1), Array(7), Array(10)).Rows(0)(0) '已经评价过的不再插入
       ''''''''''
       If IDNo = 0 Then
             Sql = "Insert Into " & TName & "(SkyCID,SkyCName,UserID,UserName,"

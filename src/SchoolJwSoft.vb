@@ -243,7 +243,7 @@ Public Class SchoolJwSoft
         Randomize(Timer)
         Dim rr As Random = New Random()
         For I = 1 To It
-            Str &= rr.Next(0, 9)
+            Str &= rr.Next(0, 10)
         Next
         XCSuiji = Str
     End Function
@@ -269,7 +269,11 @@ Public Class SchoolJwSoft
         Dim myDataAdapter As New OleDbDataAdapter(myCmd)
         '建立DataSet对象，并利用DataAdapter对象将数据填入
         Dim myDataSet As New DataSet()
-        myDataAdapter.Fill(myDataSet, TableName)
+        Try
+            myDataAdapter.Fill(myDataSet, TableName)
+        Finally
+            myConn.Close()
+        End Try
         CreateDataSet = myDataSet
         myCmd.Dispose()
         myConn.Close()
@@ -295,7 +299,11 @@ Public Class SchoolJwSoft
         Dim myDataAdapter As New OleDbDataAdapter(myCmd)
         '建立DataSet对象，并利用DataAdapter对象将数据填入
         Dim myDataSet As New DataSet()
-        myDataAdapter.Fill(myDataSet, TableName)
+        Try
+            myDataAdapter.Fill(myDataSet, TableName)
+        Finally
+            myConn.Close()
+        End Try
         CreateDataTable = myDataSet.Tables(TableName)
         myCmd.Dispose()
         myConn.Close()
@@ -314,14 +322,17 @@ Public Class SchoolJwSoft
             myCmd.Parameters.Add(New OleDbParameter("?", Value))
         Next
         Dim myDataAdapter As New OleDbDataAdapter(myCmd)
-        myDataAdapter.Fill(myDataSet, TableName)
-        myConn.Close()
+        Try
+            myDataAdapter.Fill(myDataSet, TableName)
+        Finally
+            myConn.Close()
+        End Try
         Return myDataSet.Tables(TableName)
     End Function
 
     Public Function XCSqlOpr(ByVal Strsql As String) As Integer
+        Dim myConn As OleDbConnection
         Try
-            Dim myConn As OleDbConnection
             Dim myCmd As OleDbCommand
 
             '建立Connection对象的实例
@@ -348,6 +359,28 @@ Public Class SchoolJwSoft
             XCSqlOpr = 0
         Catch ex As Exception
             XCSqlOpr = 1
+        Finally
+            If Not myConn Is Nothing Then myConn.Close()
+        End Try
+    End Function
+
+    '带参数的执行: SQL中的 ? 依次取Values中的值; 返回0成功, 1失败
+    Public Function XCSqlOprParam(ByVal Strsql As String, ByVal ParamArray Values() As String) As Integer
+        Dim myConn As New OleDbConnection(Me.ConnStr)
+        Dim myCmd As New OleDbCommand()
+        Try
+            myConn.Open()
+            myCmd.Connection = myConn
+            myCmd.CommandText = Strsql
+            For Each Value As String In Values
+                myCmd.Parameters.Add(New OleDbParameter("?", Value))
+            Next
+            myCmd.ExecuteNonQuery()
+            XCSqlOprParam = 0
+        Catch ex As Exception
+            XCSqlOprParam = 1
+        Finally
+            myConn.Close()
         End Try
     End Function
 
@@ -601,10 +634,10 @@ Public Class SchoolJwSoft
     End Function
     Public Function XCRetReGStep(ByVal Str As String) As String
 
+        Dim objconn As OleDb.OleDbConnection
         Try
             Dim strTemp As String
             Dim strConDB As String
-            Dim objconn As OleDb.OleDbConnection
             Dim objcmd As OleDb.OleDbCommand
             Dim Re As Object
             strConDB = XCSqlCon()
@@ -630,6 +663,8 @@ Public Class SchoolJwSoft
             objconn.Dispose()
         Catch ex As Exception
             Response.Write(Str)
+        Finally
+            If Not objconn Is Nothing Then objconn.Close()
         End Try
     End Function
     Public Sub IsUserLogin()
@@ -830,26 +865,26 @@ Public Class SchoolJwSoft
 
         sStr = Request.Url.ToString
         sStr = JoinChar(sStr)
-        sUrl = sStr
+        sUrl = HttpUtility.HtmlAttributeEncode(sStr)
         Dim sP2 As String
         sP2 = """"
 
         For i = CPage - PSize To CPage
             If i > 0 Then
                 If i = CPage Then
-                    iPage &= "<a href=" & sUrl & i.ToString & "><font color='#FF0000'>[" & i.ToString & "]</Font></a>"
+                    iPage &= "<a href=" & sP2 & sUrl & i.ToString & sP2 & "><font color='#FF0000'>[" & i.ToString & "]</Font></a>"
                 Else
-                    iPage &= "<a href=" & sUrl & i.ToString & ">[" & i.ToString & "]</a>"
+                    iPage &= "<a href=" & sP2 & sUrl & i.ToString & sP2 & ">[" & i.ToString & "]</a>"
                 End If
             End If
         Next
         For i = CPage + 1 To CPage + PSize
             If i <= iPCount Then
-                sNext &= "<a href=" & sUrl & i.ToString & ">[" & i.ToString & "]</a>"
+                sNext &= "<a href=" & sP2 & sUrl & i.ToString & sP2 & ">[" & i.ToString & "]</a>"
             End If
         Next
         '...........................
-        ispage = "<select class='XcSelect' name='pagef' size='1' " & "onchange=" & Chr(34) & "javascript:window.location='" & sUrl & "'+this.options[this.selectedIndex].value;" & Chr(34) & ">"
+        ispage = "<select class='XcSelect' name='pagef' size='1' " & "onchange=" & Chr(34) & "javascript:window.location='" & HttpUtility.HtmlAttributeEncode(HttpUtility.JavaScriptStringEncode(sStr)) & "'+this.options[this.selectedIndex].value;" & Chr(34) & ">"
         For i = 1 To iPCount
             ispage &= "<option value='" & i.ToString & "'"
             If CPage = i Then
@@ -941,24 +976,25 @@ Public Class SchoolJwSoft
 
         sStr = Request.Url.ToString
         sStr = JoinChar(sStr)
-        sUrl = sStr
+        sUrl = HttpUtility.HtmlAttributeEncode(sStr)
+        Dim sP2 As String = """"
 
         For i = CPage - PSize To CPage
             If i > 0 Then
                 If i = CPage Then
-                    iPage &= "<a href=" & sUrl & i.ToString & "><font color='#FF0000'>[" & i.ToString & "]</Font></a>"
+                    iPage &= "<a href=" & sP2 & sUrl & i.ToString & sP2 & "><font color='#FF0000'>[" & i.ToString & "]</Font></a>"
                 Else
-                    iPage &= "<a href=" & sUrl & i.ToString & ">[" & i.ToString & "]</a>"
+                    iPage &= "<a href=" & sP2 & sUrl & i.ToString & sP2 & ">[" & i.ToString & "]</a>"
                 End If
             End If
         Next
         For i = CPage + 1 To CPage + PSize
             If i <= iPCount Then
-                sNext &= "<a href=" & sUrl & i.ToString & ">[" & i.ToString & "]</a>"
+                sNext &= "<a href=" & sP2 & sUrl & i.ToString & sP2 & ">[" & i.ToString & "]</a>"
             End If
         Next
         '...........................
-        ispage = "<select class='XcSelect' name='pagef' size='1' " & "onchange=" & Chr(34) & "javascript:window.location='" & sUrl & "'+this.options[this.selectedIndex].value;" & Chr(34) & ">"
+        ispage = "<select class='XcSelect' name='pagef' size='1' " & "onchange=" & Chr(34) & "javascript:window.location='" & HttpUtility.HtmlAttributeEncode(HttpUtility.JavaScriptStringEncode(sStr)) & "'+this.options[this.selectedIndex].value;" & Chr(34) & ">"
         For i = 1 To iPCount
             ispage &= "<option value='" & i.ToString & "'"
             If CPage = i Then
@@ -1260,7 +1296,7 @@ Public Class SchoolJwSoft
         For j = 0 To DS.Rows.Count - 1
             tStr = ""
             For i = 0 To DS.Columns.Count - 1
-                tStr += CStr(DS.Rows(j).Item(i)).ToString + Chr(9)
+                tStr += DS.Rows(j).Item(i).ToString + Chr(9)
             Next
             sw.WriteLine(tStr)
         Next
@@ -1285,7 +1321,7 @@ Public Class SchoolJwSoft
             tStr = ""
             For j = 0 To DS.Columns.Count - 1
                 If DS.Columns(j).ColumnName.ToLower = "InUserType".ToLower Then
-                    typeName = CStr(DS.Rows(i).Item(j)).ToString
+                    typeName = DS.Rows(i).Item(j).ToString
                     If typeName = "1" Then
                         typeName = "学生"
                     Else
@@ -1293,7 +1329,7 @@ Public Class SchoolJwSoft
                     End If
                     tStr += typeName + Chr(9)
                 Else
-                    tStr += CStr(DS.Rows(i).Item(j)).ToString + Chr(9)
+                    tStr += DS.Rows(i).Item(j).ToString + Chr(9)
                 End If
 
             Next
@@ -1393,26 +1429,26 @@ Public Class SchoolJwSoft
 
         sStr = Request.Url.ToString
         sStr = JoinChar(sStr)
-        sUrl = sStr
+        sUrl = HttpUtility.HtmlAttributeEncode(sStr)
         Dim sP2 As String
         sP2 = """"
 
         For i = CPage - PSize To CPage
             If i > 0 Then
                 If i = CPage Then
-                    iPage &= "<a href=" & sUrl & i.ToString & "><font color='#FF0000'>[" & i.ToString & "]</Font></a>"
+                    iPage &= "<a href=" & sP2 & sUrl & i.ToString & sP2 & "><font color='#FF0000'>[" & i.ToString & "]</Font></a>"
                 Else
-                    iPage &= "<a href=" & sUrl & i.ToString & ">[" & i.ToString & "]</a>"
+                    iPage &= "<a href=" & sP2 & sUrl & i.ToString & sP2 & ">[" & i.ToString & "]</a>"
                 End If
             End If
         Next
         For i = CPage + 1 To CPage + PSize
             If i <= iPCount Then
-                sNext &= "<a href=" & sUrl & i.ToString & ">[" & i.ToString & "]</a>"
+                sNext &= "<a href=" & sP2 & sUrl & i.ToString & sP2 & ">[" & i.ToString & "]</a>"
             End If
         Next
         '...........................
-        ispage = "<select class='XcSelect' name='pagef' size='1' " & "onchange=" & Chr(34) & "javascript:window.location='" & sUrl & "'+this.options[this.selectedIndex].value;" & Chr(34) & ">"
+        ispage = "<select class='XcSelect' name='pagef' size='1' " & "onchange=" & Chr(34) & "javascript:window.location='" & HttpUtility.HtmlAttributeEncode(HttpUtility.JavaScriptStringEncode(sStr)) & "'+this.options[this.selectedIndex].value;" & Chr(34) & ">"
         For i = 1 To iPCount
             ispage &= "<option value='" & i.ToString & "'"
             If CPage = i Then
@@ -1701,7 +1737,9 @@ Public Class SchoolJwSoft
         ChkC = 3
         '过滤开始
         For Es = 0 To UBound(AllHy)
-            If InStr(QStr, AllHy(Es).ToLower) > 0 Then
+            Dim Pattern As String = Text.RegularExpressions.Regex.Escape(AllHy(Es).ToLower)
+            If Char.IsLetter(AllHy(Es), 0) Then Pattern = "(?<![a-z])" & Pattern & "(?![a-z])" '字母关键字须是整词, 词中的字母不算
+            If Text.RegularExpressions.Regex.IsMatch(QStr, Pattern) Then
                 CheckQE = True
                 Exit For
             End If

@@ -267,7 +267,7 @@ Public Class ScoreAdmin_ScoreInfo
             ID = Item.Cells(0).Text.ToString
             SkyText1 = CType(Item.FindControl("Textbox" & Num1.ToString), TextBox)
             SkyText2 = CType(Item.FindControl("Textbox" & Num2.ToString), TextBox)
-            SkyText2.Text = CStr(CSng(SkyText1.Text.ToString) * CSng(ZHScore.ToString) / 100)
+            SkyText2.Text = CStr(CSng(Val(SkyText1.Text.ToString)) * CSng(Val(ZHScore.ToString)) / 100) '空白按0计
         Next
         Script = "操作信息成功!"
         LiteralScript.Text = ShowMessage(Script)
@@ -281,10 +281,10 @@ Public Class ScoreAdmin_ScoreInfo
 
         Dim Bb(5) As Single
         Dim Cc(5) As Single
-        Bb(1) = CType(TxtPs.Text, Single)
-        Bb(2) = CType(TxtZy.Text, Single)
-        Bb(3) = CType(TxtQZ.Text, Single)
-        Bb(4) = CType(TxtQM.Text, Single)
+        Bb(1) = CType(Val(TxtPs.Text), Single) '空白按0计
+        Bb(2) = CType(Val(TxtZy.Text), Single)
+        Bb(3) = CType(Val(TxtQZ.Text), Single)
+        Bb(4) = CType(Val(TxtQM.Text), Single)
         ZHScore = TxTCC.Text.ToString()
         Num1 = CInt(DrpSScore.Items(DrpSScore.SelectedIndex).Value.ToString())
         Num2 = CInt(DrpSScore2.Items(DrpSScore2.SelectedIndex).Value.ToString())
@@ -298,10 +298,10 @@ Public Class ScoreAdmin_ScoreInfo
 
             SkyText2 = CType(Item.FindControl("Textbox1"), TextBox)
 
-            Cc(1) = CSng(SsdtQm.Text.ToString) * Bb(1) / 100
-            Cc(2) = CSng(SkyZhq.Text.ToString) * Bb(2) / 100
-            Cc(3) = CSng(SkyScq.Text.ToString) * Bb(3) / 100
-            Cc(4) = CSng(SkyPsq.Text.ToString) * Bb(4) / 100
+            Cc(1) = CSng(Val(SsdtQm.Text.ToString)) * Bb(1) / 100
+            Cc(2) = CSng(Val(SkyZhq.Text.ToString)) * Bb(2) / 100
+            Cc(3) = CSng(Val(SkyScq.Text.ToString)) * Bb(3) / 100
+            Cc(4) = CSng(Val(SkyPsq.Text.ToString)) * Bb(4) / 100
             Cc(5) = Cc(1) + Cc(2) + Cc(3) + Cc(4)
             SkyText2.Text = Cc(5).ToString
 

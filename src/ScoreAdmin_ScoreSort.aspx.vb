@@ -190,9 +190,8 @@ Partial Public Class ScoreAdmin_ScoreSort
                     '插入数据开始
                     Dim insertstr As String = "Insert Into " & TableNameX
                     insertstr = insertstr & "(SkyCID,SkyCName,SkyTerm,SkyDid,SkyClass,UserID,UserName)"
-                    insertstr = insertstr & " Values('" & A(1) & "','" & A(2) & "','" & A(8) & "','" & A(9) & "','" & A(10) & "','"
-                    insertstr += Common.Tables(TableName).Rows(i).Item("UserID") + "','" + Common.Tables(TableName).Rows(i).Item("UserName") + "')"
-                    Dim Intsql1 As Integer = XCSqlOpr(insertstr)
+                    insertstr = insertstr & " Values(?,?,?,?,?,?,?)"
+                    Dim Intsql1 As Integer = XCSqlOprParam(insertstr, A(1), A(2), A(8), A(9), A(10), Common.Tables(TableName).Rows(i).Item("UserID").ToString, Common.Tables(TableName).Rows(i).Item("UserName").ToString)
                     If Intsql1 = 0 Then
                         SuccessNum = SuccessNum + 1
                     Else

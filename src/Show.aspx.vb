@@ -38,6 +38,7 @@ Public Class Show
                 Case "1"
                     tx = XcIsDBNull(ds.Tables(tableName).Rows(0).Item("SEMail"))
                 Case "2"
+                    MustAdminGL() '邮箱密码只给管理员看
                     tx = XcIsDBNull(ds.Tables(tableName).Rows(0).Item("SPwd"))
                 Case "3"
                     tx = XcIsDBNull(ds.Tables(tableName).Rows(0).Item("SJishu"))

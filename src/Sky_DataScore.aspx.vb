@@ -94,7 +94,7 @@ Partial Class StudentScore
         MyTmpDataTable = CreateDataTable(SqlText, MySkyTmpSql)
 
         If MyTmpDataTable.Rows.Count <> 0 Then
-            TmpScore = MyTmpDataTable.Rows(0).Item("ScoreZH")
+            TmpScore = XcIsDBNull(MyTmpDataTable.Rows(0).Item("ScoreZH"))
             TmpScore = "<a herf='#' title='详细信息'>" & TmpScore & "</a>"
         Else
             TmpScore = "暂未输入"

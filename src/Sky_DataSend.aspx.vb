@@ -31,6 +31,7 @@ Partial Class StudentSendBox
             Call Sql2008()
         End If
 
+        If Page.IsPostBack Then Call JwcLogin() '回发时同样验证登录
         If Page.IsPostBack = False Then
             Call JwcLogin()
             Call InitUser()
@@ -105,7 +106,7 @@ Partial Class StudentSendBox
                     SuccessCount = SuccessCount + 1
                 Else
                     ErrCount = ErrCount + 1
-                    Response.Write(MySql)
+                    Response.Write(Server.HtmlEncode(MySql))
                 End If
             Next
             Dim ErrMess As String = "发送内部信息提示" & "\n"

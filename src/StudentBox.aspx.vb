@@ -30,6 +30,7 @@ Public Class StudentBox
 
     Private Sub Page_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         If Page.IsPostBack = False Then Sql2008()
+        If Page.IsPostBack Then JwcLogin() '回发时同样验证登录
         If Page.IsPostBack = False Then
             JwcLogin()
             ShowFpage()

@@ -179,7 +179,7 @@ Public Class StudentMInfo
         End If
 
 
-        If TeacherSaveInfo(3).Length < 7 Then
+        If TeacherSaveInfo(3).Length < 8 Then
             LiteralScript.Text = ShowMessage("学生编号必须是8位")
             Exit Sub
         End If
@@ -258,7 +258,7 @@ Public Class StudentMInfo
                 ShowStr = "系统提示 修改" & TeacherSaveInfo(3) & "成功"
             Else
                 ShowStr = "系统提示 修改" & TeacherSaveInfo(3) & "失败"
-                Response.Write(ISql)
+                Response.Write(Server.HtmlEncode(ISql))
                 Response.End()
             End If
 
@@ -279,7 +279,7 @@ Public Class StudentMInfo
                 ShowStr = "系统提示 增加" & TeacherSaveInfo(3) & "成功"
             Else
                 ShowStr = "系统提示 增加" & TeacherSaveInfo(3) & "失败"
-                Response.Write(ISql)
+                Response.Write(Server.HtmlEncode(ISql))
                 Response.End()
             End If
 

@@ -94,7 +94,7 @@ Public Class TeacherCxjgInfo
         Dim m, Si As Integer
         Dim SkyDt, gradeDt As DataTable
         Dim SkySum As String
-        Dim SkySum2 As Integer
+        Dim SkySum2 As Double '平均分不取整, 以免进到更高的分数线
         '----------------------------------------
         Dim u As Integer
         '----------------------------------------

@@ -21,6 +21,7 @@ Public Partial Class TeacherCxjgListImages
             Sql2008()
         End If
 
+        If Page.IsPostBack Then JwcLogin() '回发时同样验证登录
         If Page.IsPostBack = False Then
             JwcLogin()
             ShowFpage()
@@ -117,6 +118,8 @@ Public Partial Class TeacherCxjgListImages
         '
         If I = 0 Then
             LiteralScript.Text = ShowMessage("删除成功!")
+            ShowFpage() '删除后重新显示列表和图形
+            ShowGDIImages()
         Else
             LiteralScript.Text = ShowMessage("删除失败!")
             Response.Write(IDString)

@@ -112,6 +112,7 @@ Public Class TeacherPjrkInfo
             Call Sql2008()
         End If
 
+        If Me.Page.IsPostBack Then Call JwcLogin() '回发时同样验证登录
         If Me.Page.IsPostBack = False Then
             Call JwcLogin()
             Call ShowFpage()
@@ -205,7 +206,7 @@ Public Class TeacherPjrkInfo
             rad1 = "rad" & QueList(i)
             RadioButtonListN = SkyReplaceBad(Request.Form(rad1))
             s += RadioButtonListN.ToString() + "*"
-            TotalNum += CInt(RadioButtonListN)
+            TotalNum += CInt(Val(RadioButtonListN)) '未选的题按0分
         Next
         NewPrice = TotalNum.ToString
         s = s.Trim("*"c)
@@ -222,7 +223,7 @@ Public Class TeacherPjrkInfo
         Sql3(8) = Session.Item(SkyUserName)
         Sql3(9) = SkyReplaceBad(Request.UserHostAddress.ToString)
         Sql3(10) = Session.Item(SkyUserType)
-        UnRowN = 0
+        UnRowN = CreateDataTableParam("Select Count(*) From " & TName & " Where SkyCID=? And InUserID=? And InUserType=?", TName, Sql3(1), Sql3(7), Sql3(10)).Rows(0)(0) '已经评价过的不再插入
         If UnRowN = 0 Then
             Sql1 = "Insert Into " & TName & "(SkyCID,SkyCName,UserID,UserName,"
             Sql1 = Sql1 & "SkyCorse,SkyCorseInt,InUserID,InUserName,SkyIP,InUserType)"

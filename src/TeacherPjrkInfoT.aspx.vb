@@ -23,6 +23,7 @@ Partial Public Class TeacherPjrkInfoT
     Private Sub Page_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         '在此处放置初始化页的用户代码
         If Not Page.IsPostBack Then Sql2008()
+        If Page.IsPostBack Then JwcLogin() '回发时同样验证登录
         If Not Page.IsPostBack Then
             JwcLogin()
             ShowFpage()
@@ -114,7 +115,7 @@ Partial Public Class TeacherPjrkInfoT
             RadN = "rad" & StrArray(LengthNow)
             QueryN = SkyReplaceBad(Request.Form(RadN))
             SkyAllClass = SkyAllClass & QueryN.ToString() & "*"
-            SkySum = SkySum + CInt(QueryN)
+            SkySum = SkySum + CInt(Val(QueryN)) '未选的题按0分
             LengthNow = LengthNow + 1
         End While
         SkySumT = SkySum.ToString()
@@ -133,7 +134,7 @@ Partial Public Class TeacherPjrkInfoT
         JustOpenInfo(10) = CType(Session(SkyUserType), String)
         '-----值输入处理开始-----
 
-        mark = 0
+        mark = CreateDataTableParam("Select Count(*) From " & TName & " Where SkyCID=? And InUserID=? And InUserType=?", TName, JustOpenInfo(1), JustOpenInfo(7), JustOpenInfo(10)).Rows(0)(0) '已经评价过的不再插入
         If mark = 0 Then
             '-----SQL处理开始-----
             SQL = "Insert Into " & TName & "(SkyCID,SkyCName,UserID,UserName,"

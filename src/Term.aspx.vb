@@ -38,9 +38,10 @@ Public Class Admin_Term
 #End Region
 
     Private Sub Page_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
-        ' Checks run only on the first request; the grid and button handlers are set up after
-        ' login and permission pass.
+        ' Login and permission are checked on every request; the grid and button handlers are set
+        ' up on the first request after they pass.
         If Page.IsPostBack = False Then Sql2008() '检测数据库连接
+        If Page.IsPostBack Then MustAdminGL() '回发时同样验证权限
         If Page.IsPostBack = False Then
             JwcLogin()
             MustAdminGL() '权限
@@ -200,8 +201,8 @@ Public Class Admin_Term
         a(2) = TxtShowID2.Text.ToString.Trim
         a(3) = "0"
         a(0) = TxtTerm2.ToolTip.ToString.Trim
-        ' SkyMain is written as 0, so editing the default term clears its default flag.
-        Sql = "Update " & Tname & " Set SkyTerm='" & Replace(a(1), "'", "''") & "',ShowID=" & Val(a(2)) & ",SkyMain=" & a(3) & ""
+        ' SkyMain is left as it is, so editing the default term keeps it the default.
+        Sql = "Update " & Tname & " Set SkyTerm='" & Replace(a(1), "'", "''") & "',ShowID=" & Val(a(2))
         Sql = Sql & " Where ID=" & a(0)
         ' A missing or non-digit ID counts as failure without running the SQL.
         If IsTermID(a(0)) Then

@@ -55,7 +55,7 @@ Partial Public Class Top
             '--------------初始化赋值初始开始-----------------
         End If
 
-        myLogo = "<a href=" & JustOpenInfo(2) & " target=""_blank"" title=" & JustOpenInfo(3) & "><img src=" & JustOpenInfo(1) & " border=""0"" id=""userlogo"" width=""130"" height=""60""></a>"
+        myLogo = "<a href=""" & HttpUtility.HtmlAttributeEncode(JustOpenInfo(2)) & """ target=""_blank"" title=""" & HttpUtility.HtmlAttributeEncode(JustOpenInfo(3)) & """><img src=""" & HttpUtility.HtmlAttributeEncode(JustOpenInfo(1)) & """ border=""0"" id=""userlogo"" width=""130"" height=""60""></a>"
 
         Literalinfo.Text = myLogo
         LitSoftName.Text = "<script language='javascript'>SoftTopParentName('" & JustOpenInfo(3) & "');</script>"

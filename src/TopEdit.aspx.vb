@@ -29,9 +29,10 @@ Public Class Admin_TopEdit
 #End Region
 
     Private Sub Page_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
-        ' Checks run only on the first request, in this order: database connection, login, admin
-        ' permission, and only then is the form filled.
+        ' On the first request the checks run in this order: database connection, login, admin
+        ' permission, and only then is the form filled. A postback checks login and permission again.
         If Page.IsPostBack = False Then Sql2008() '检测数据库连接
+        If Page.IsPostBack Then MustAdminGL() '回发时同样验证权限
         If Page.IsPostBack = False Then
             IsUserUOK()
             JwcLogin()
@@ -72,7 +73,7 @@ Public Class Admin_TopEdit
             TextBox5.Text = ArrInfo(5)
             Ds.Dispose()
         Catch ex As Exception
-
+            BtnModify.Enabled = False '没有读到原设置, 不能保存, 以免用空白覆盖
         End Try
 
     End Sub

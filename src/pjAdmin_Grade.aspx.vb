@@ -70,8 +70,8 @@ Public Class pjAdmin_Grade
             TxtNote.ToolTip = ArtID
             TxtNum.Text = e.Item.Cells(2).Text.ToString()
             TxtGrade.Text = e.Item.Cells(3).Text.ToString()
-            TxtNote.Text = e.Item.Cells(4).Text.ToString()
-            TxtIMG.Text = e.Item.Cells(5).Text.ToString()
+            TxtNote.Text = e.Item.Cells(4).Text.ToString().Replace("&nbsp;", "") '空单元格显示为&nbsp;
+            TxtIMG.Text = e.Item.Cells(5).Text.ToString().Replace("&nbsp;", "")
             Btn1.Text = "确认修改"
 
         End If
@@ -156,9 +156,10 @@ Public Class pjAdmin_Grade
             LiteralScript.Text = ShowMessage(Sky_Log & "成功")
             Btn1.Text = "确认增加"
             UserOprLog("评价等级", Sky_Log)
+            ShowFpage()
         Else
             LiteralScript.Text = ShowMessage(Sky_Log & "增加评价失败")
-            Response.Write(SkyOpera)
+            Response.Write(Server.HtmlEncode(SkyOpera))
         End If
     End Sub
 

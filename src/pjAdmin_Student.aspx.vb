@@ -184,7 +184,7 @@ Public Class pjAdmin_Student
             UserOprLog("学生评价等级", MyLogMess)
         Else
             LiteralScript.Text = ShowMess(MyLogMess & "增加评价失败", ShowUrlDef())
-            Response.Write(mySQL)
+            Response.Write(Server.HtmlEncode(mySQL))
         End If
     End Sub
     ''' <summary>

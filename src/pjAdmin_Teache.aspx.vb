@@ -194,7 +194,7 @@ Public Class pjAdmin_Teacher
             UserOprLog("学生评价等级", strName)
         Else
             Me.LiteralScript.Text = ShowMess(strName & "增加评价失败", ShowUrlDef())
-            Response.Write(strSql)
+            Response.Write(Server.HtmlEncode(strSql))
         End If
     End Sub
 End Class

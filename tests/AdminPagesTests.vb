@@ -42,15 +42,15 @@ Public Class AdminPagesTests
     End Sub
 
     <Fact>
-    Public Sub TermIsPickedAndSaved()
-        Dim ID As String = NewID("SkyTerm", "SkyTerm,ShowID,SkyMain", "'T5x学期乙',8,0")
+    Public Sub DefaultTermIsPickedAndSavedAndStaysTheDefault()
+        Dim ID As String = NewID("SkyTerm", "SkyTerm,ShowID,SkyMain", "'T5x学期乙',8,1")
         Dim B As Browser = Admin("/admin/Term.aspx?currentpage=99")
-        B.PostBack(Link(B, "T5x学期乙", 1), "")
+        B.PostBack(Link(B, "T5x学期乙", 0), "")
         Assert.Equal("T5x学期乙", B.FormFields()("TxtTerm2"))
         Assert.Equal("8", B.FormFields()("TxtShowID2"))
         B.Submit("Btn2", "TxtTerm2", "T5x学期丙", "TxtShowID2", "9")
         Assert.Equal(Ok & "修改学期成功!", B.Alerts().Single())
-        Assert.Equal("T5x学期丙|9", Db.Sql("select SkyTerm, ShowID from SkyTerm where ID=" & ID))
+        Assert.Equal("T5x学期丙|9|1", Db.Sql("select SkyTerm, ShowID, SkyMain from SkyTerm where ID=" & ID))
         Db.Sql("delete from SkyTerm where ID=" & ID)
     End Sub
 
@@ -174,6 +174,19 @@ Public Class AdminPagesTests
             Assert.DoesNotContain("<form", B.Html)
         Next
         Db.Sql("delete from SkyTeacher where UserID='T5x1'")
+    End Sub
+
+    <Fact>
+    Public Sub PostbackAfterTheSessionEndsRunsNoHandler()
+        For Each Form As String() In {New String() {"Admin_Power", "Btn1", "TxtTerm1", "t5xlate", "TxtShowID1", "pw"},
+                                      New String() {"Admin_DataBase", "BtnSql", "TxtSql", "Insert Into SkyAdminUser(UserName) Values('t5xlate')"}}
+            Dim Expired As New Browser()
+            Dim B As Browser = Admin("/admin/" & Form(0) & ".aspx")
+            Expired.Html = B.Html : Expired.Url = B.Url
+            Expired.Submit(Form(1), Form.Skip(2).ToArray())
+            Assert.Contains("window.location='/admin/admin_Login.aspx'", Expired.Html)
+            Assert.Equal("0", Db.Sql("select count(*) from SkyAdminUser where UserName='t5xlate'"))
+        Next
     End Sub
 
     ' ---- Admin_DataBase.aspx ----

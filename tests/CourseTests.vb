@@ -40,7 +40,7 @@ Public Class CourseTests
         Pairs.AddRange({"ChkMain$0", "on", "ChkMain$1", "on", "ChkMain$18", "on", "TxtCName", "高等数学", "TxtNote", "Note", "DrpRoom", "R7", "DropTerm", "1"})
         B.Submit("BtnOk", Pairs.ToArray())
         Assert.Contains("教务管理系统提示您:增加课程成功", B.Alerts())
-        Assert.Equal("T7a0042|高等数学|note|张a|1|D7|C7a|R7|3|" & Entries("T7a0042", "高等数学", "a", "11", "12", "33"),
+        Assert.Equal("T7a0042|高等数学|Note|张a|1|D7|C7a|R7|3|" & Entries("T7a0042", "高等数学", "a", "11", "12", "33"),
                      Db.Sql("Select SkyCID,SkyCName,SkyCNote,UserName,SkyTerm,SkyDID,SkyClass,SkyRoom,SkyCHow,SkyCT From SkyCourse Where UserID='T7a'"))
         Assert.Equal("42", Db.Sql("Select SkyAutoNum From SkyTeacher Where UserID='T7a'"))
     End Sub
@@ -48,9 +48,9 @@ Public Class CourseTests
     <Fact>
     Public Sub AddRefusesNoTermAndAWrongNumberOfPeriods()
         Setup("b")
-        Db.Sql("Insert Into SkyCourse(SkyCID,SkyCName,UserID,UserName,SkyTerm,SkyDID,SkyClass,SkyRoom,SkyCT,SkyCHow) Values('T7b0001','体育','T7b','张b','1','D7','C7b','R7','" & Entries("T7b0001", "体育", "b", "11") & "',1)")
+        Db.Sql("Insert Into SkyCourse(SkyCID,SkyCName,UserID,UserName,SkyTerm,SkyDID,SkyClass,SkyRoom,SkyCT,SkyCHow) Values('T7b0001','Tom''s体育','T7b','张b','1','D7','C7b','R7','" & Entries("T7b0001", "Tom''s体育", "b", "11") & "',1)")
         Dim B As Browser = AddPage("b")
-        Assert.Contains("Color='#FF0000'", B.Html)
+        Assert.Contains("Color='#FF0000' title='课程名称:Tom&#39;s体育|", B.Html)
         B.Submit("BtnOk", "DropTerm", "0")
         Assert.Equal({"教务管理系统提示您:请选择开课的学期等信息"}, B.Alerts())
         ' Two free periods picked; untick one and tick the teacher's taken period 11, which does not count.
@@ -58,6 +58,24 @@ Public Class CourseTests
         B.Submit("BtnOk", Ticked(B)(0), Nothing, "ChkMain$0", "on", "TxtCName", "语文")
         Assert.Equal({"教务管理系统提示您:请开课的节数和课时数量不符\n或者您选择了已经开课的课时了!"}, B.Alerts())
         Assert.Equal("1", Db.Sql("Select Count(*) From SkyCourse Where UserID='T7b'"))
+    End Sub
+
+    <Fact>
+    Public Sub OtherTeacherOrClassClearsTheTakenMarksAndNoClassStopsTheSave()
+        Setup("e")
+        Setup("f")
+        Db.Sql("Insert Into SkyCourse(SkyCID,SkyCName,UserID,UserName,SkyTerm,SkyDID,SkyClass,SkyRoom,SkyCT,SkyCHow) Values('T7e0001','体育','T7e','张e','1','D7','C7e','R7','" & Entries("T7e0001", "体育", "e", "11") & "',1)")
+        Dim B As Browser = AddPage("e")
+        Assert.Contains("Color='#FF0000'", B.Html)
+        B.PostBack("DropTeacher", "", "DropTeacher", "T7f")
+        B.PostBack("DrpBj", "", "DrpBj", "C7f")
+        Assert.DoesNotContain("Color='#", B.Html)
+        ' another department empties the classes, so the periods are locked and nothing is saved
+        B.PostBack("DrpSearch", "", "DrpSearch", "0")
+        Assert.Contains("name=""ChkMain$0"" disabled=""disabled""", B.Html)
+        B.Submit("BtnOk", "DrpHow", "1", "DropTerm", "1", "TxtCName", "无班级")
+        Assert.Equal({"教务管理系统提示您:请选择开课的时间和班级等信息"}, B.Alerts())
+        Assert.Equal("0", Db.Sql("Select Count(*) From SkyCourse Where SkyCName='无班级'"))
     End Sub
 
     ''' <summary>The teacher is of another department (D7X) than the class and the course's SkyDID.</summary>
@@ -82,6 +100,25 @@ Public Class CourseTests
         Assert.Contains("教务管理系统提示您:修改课程成功", B.Alerts())
         Assert.Equal("T7c|高等数学A|3|" & Entries("T7c0042", "高等数学A", "c", "11", "12", "35"),
                      Db.Sql("Select UserID,SkyCName,SkyCHow,SkyCT From SkyCourse Where ID=" & Id))
+    End Sub
+
+    <Fact>
+    Public Sub EditOfAnotherClassDropsTheOldClassMarksAndNoClassStopsTheSave()
+        Setup("g")
+        Db.Sql("Insert Into SkyClass(SkyDID,SkyCID,SkyCName) Values('D7','C7g2','七班g2')")
+        Dim Id As String = Db.Sql("Insert Into SkyCourse(SkyCID,SkyCName,UserID,UserName,SkyTerm,SkyDID,SkyClass,SkyRoom,SkyCT,SkyCHow) Values('T7x0001','体育','T7x','张x','1','D7','C7g','R7','" &
+                                  Entries("T7x0001", "体育", "x", "15") & "',1);" &
+                                  "Insert Into SkyCourse(SkyCID,SkyCName,SkyCNote,UserID,UserName,SkyTerm,SkyDID,SkyClass,SkyRoom,SkyCT,SkyCHow) Values('T7g0042','高等数学','n','T7g','张g','1','D7','C7g','R7','" &
+                                  Entries("T7g0042", "高等数学", "g", "11") & "',1);Select last_insert_rowid()")
+        Dim B As Browser = Browser.LoggedIn("admin", "admin", 3)
+        B.Open("/admin/Admin_CourseInfoM.aspx?ID=" & Id)
+        Assert.Contains("Color='#0000FF'", B.Html)
+        B.PostBack("DrpBj", "", "DrpBj", "C7g2")
+        Assert.DoesNotContain("Color='#0000FF'", B.Html)
+        B.PostBack("DrpSearch", "", "DrpSearch", "0")
+        B.Submit("BtnOk")
+        Assert.Equal({"教务管理系统提示您:请选择开课的时间和班级等信息"}, B.Alerts())
+        Assert.Equal("C7g|D7", Db.Sql("Select SkyClass,SkyDID From SkyCourse Where ID=" & Id))
     End Sub
 
     <Fact>

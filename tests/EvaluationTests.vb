@@ -34,6 +34,7 @@ Public Class EvaluationTests
         B.Open("/admin/pjAdmin_Grade.aspx")
         B.Submit("Btn1", "TxtGrade", "优九", "TxtNote", "很好", "TxtNum", "90", "TxtIMG", "images/sy.gif")
         Assert.Equal("教务管理系统提示您:增加新的等级成功", B.Alerts().Single())
+        Assert.Contains("<td>优九</td>", B.Html)
         Dim Id As String = Db.Sql("select ID from SkyGrade where SkyGrade='优九'")
         B.Open("/admin/pjAdmin_Grade.aspx")
         B.PostBack(ModifyLink(B, Id), "")
@@ -52,6 +53,10 @@ Public Class EvaluationTests
         Dim B As Browser = Browser.LoggedIn("admin", "admin", 3)
         Db.Sql("delete from SkyContent where SkyType=1")
         B.Open("/admin/pjAdmin_Student.aspx")
+        B.Submit("Btn1", "TxtNote", "讲课<9", "TxtShowID", "1", "TxtC1", "十")
+        Assert.Equal("教务管理系统提示您:增加新的学生评价内容增加评价失败", B.Alerts().Single())
+        Assert.Contains("讲课&lt;9", B.Html)
+        Assert.DoesNotContain("讲课<9", B.Html)
         B.Submit("Btn1", "TxtNote", "讲课清楚", "TxtShowID", "1", "TxtC1", "10", "TxtC2", "8", "TxtC3", "6", "TxtC4", "4")
         Assert.Equal("教务管理系统提示您:增加新的学生评价内容成功", B.Alerts().Single())
         Dim Id As String = Db.Sql("select ID from SkyContent where SkyType=1 and Scontent1='讲课清楚'")
@@ -100,6 +105,9 @@ Public Class EvaluationTests
         Assert.Contains("您给的成绩是：11分！", B.Alerts().Single())
         Assert.Contains("window.location='PjList.aspx'", B.Html)
         Assert.Equal("Math9|T9a|王九|8*3|11|S9a|张九|1", Db.Sql("select SkyCName,UserID,UserName,SkyCorse,SkyCorseInt,InUserID,InUserName,InUserType from SkyTeacherCorse where SkyCID='C9p'"))
+        ' posting the form again adds nothing
+        B.Submit("BtnSave", "rad" & Ids(0), "8", "rad" & Ids(1), "3")
+        Assert.Equal("教务管理系统提示您:对不起，课程(Math9)您已经评价过了，不能在评价了！", B.Alerts().Single())
         B.Open("/admin/PjInfo.aspx?ID=1&a=C9p" & Course)
         Assert.Equal("教务管理系统提示您:对不起，课程(Math9)您已经评价过了，不能在评价了！", B.Alerts().Single())
         Assert.Contains("window.location='PjList.aspx'", B.Html)
@@ -117,6 +125,9 @@ Public Class EvaluationTests
         B.Submit("BtnSave", "rad" & Ids(0), "6", "rad" & Ids(1), "5")
         Assert.Equal("教务管理系统提示您:评价信息成功输入到数据库，感谢您的评价！", B.Alerts().Single())
         Assert.Equal("T9a|6*5|11|T9b|2", Db.Sql("select UserID,SkyCorse,SkyCorseInt,InUserID,InUserType from SkyTeacherCorse where SkyCID='C9q'"))
+        B.Submit("BtnSave", "rad" & Ids(0), "6", "rad" & Ids(1), "5")
+        Assert.Equal("教务管理系统提示您:对不起，课程(Math9)您已经评价过了，不能在评价了！", B.Alerts().Single())
+        Assert.Equal("1", Db.Sql("select count(*) from SkyTeacherCorse where SkyCID='C9q'"))
     End Sub
 
     <Fact>
@@ -130,6 +141,9 @@ Public Class EvaluationTests
         B.Submit("BtnSave", "rad" & Ids(0), "2", "rad" & Ids(1), "0")
         Assert.Equal("教务管理系统提示您:评价信息成功输入到数据库，感谢您的评价！", B.Alerts().Single())
         Assert.Equal("T9a|2*0|2|T9b|2", Db.Sql("select UserID,SkyCorse,SkyCorseInt,InUserID,InUserType from SkyTeacherCorse where SkyCID='C9u'"))
+        B.Submit("BtnSave", "rad" & Ids(0), "2", "rad" & Ids(1), "0")
+        Assert.Equal("教务管理系统提示您:对不起，课程(Math9)您已经评价过了，不能在评价了！", B.Alerts().Single())
+        Assert.Equal("1", Db.Sql("select count(*) from SkyTeacherCorse where SkyCID='C9u'"))
         B.Open("/admin/TeacherPjrkInfoT.aspx?ID=1&a=C9u" & Course)
         Assert.Equal("教务管理系统提示您:对不起，课程(Math9)您已经评价过了，不能在评价了！", B.Alerts().Single())
     End Sub
@@ -169,6 +183,7 @@ Public Class EvaluationTests
         B.Submit("BtnDel", Box(B, Id), "on")
         Assert.Equal("教务管理系统提示您:删除成功!", B.Alerts().Single())
         Assert.Equal("2", Db.Sql("select count(*) from SkyTeacherCorse where SkyCID='C9s'"))
+        Db.Sql("update SkyTeacherCorse set SkyTime=null where SkyCID='C9s' and InUserID='T9b'")
         B.Submit("BtnExcel")
         Dim Lines() As String = B.Html.Trim().Split(ChrW(10))
         Assert.Equal(2, Lines.Length)
@@ -176,7 +191,7 @@ Public Class EvaluationTests
     End Sub
 
     <Fact>
-    Public Sub ChartPageDrawsOneBarPerRowAndKeepsItAfterDelete()
+    Public Sub ChartPageDrawsOneBarPerRowAndRedrawsItAfterDelete()
         People()
         Rows("C9t")
         Dim B As Browser = Browser.LoggedIn("admin", "admin", 3)
@@ -192,6 +207,7 @@ Public Class EvaluationTests
         B.Submit("BtnDel", Box(B, Id), "on")
         Assert.Equal("教务管理系统提示您:删除成功!", B.Alerts().Single())
         Assert.Equal("2", Db.Sql("select count(*) from SkyTeacherCorse where SkyCID='C9t'"))
-        Assert.Contains(Img.Groups(1).Value, B.Html)
+        Assert.DoesNotContain(Img.Groups(1).Value, B.Html)
+        Assert.Contains("width=""400"" height=""70""", B.Html)
     End Sub
 End Class

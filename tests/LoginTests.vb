@@ -66,7 +66,9 @@ Public Class LoginTests
     Public Sub ShowAnswersTheChosenContactField()
         Dim B As New Browser()
         Assert.Contains("jiaowu@school.example", B.Open("/admin/Show.aspx?ID=1"))
-        Assert.Contains("请在系统设置中填写邮箱密码", B.Open("/admin/Show.aspx?ID=2"))
+        Assert.DoesNotContain("请在系统设置中填写邮箱密码", B.Open("/admin/Show.aspx?ID=2"))
+        Assert.Contains("window.location='/admin/admin_Login.aspx'", B.Html)
+        Assert.Contains("请在系统设置中填写邮箱密码", Browser.LoggedIn("admin", "admin", 3).Open("/admin/Show.aspx?ID=2"))
         Assert.Contains("技术支持：示范学校信息中心", B.Open("/admin/Show.aspx?ID=3"))
         Assert.Contains("smtp.school.example", B.Open("/admin/Show.aspx?ID=9"))
     End Sub

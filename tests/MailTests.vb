@@ -55,6 +55,11 @@ Public Class MailTests
         Send(B, "/admin/Sky_DataSend.aspx", "T10a", "请假10")
         Assert.Equal(Tip & "发送内部信息提示\n共发送信息〖1〗条\n成功发送〖1〗条\n失败发送〖0〗条", B.Alerts().Single())
         Assert.Equal("1|S10a|2|T10a", Db.Sql("select SkyFromT,SkyFrom,SkyTot,SkyTo from SkyEmail where SkyName='请假10'"))
+        ' a failed send shows its statement as text
+        B.Submit("BtnSend", "EasyMail_To", "T10a", "TxtTitle", "", "TxtInfo", "成绩<90分")
+        Assert.Contains("失败发送〖1〗条", B.Alerts().Single())
+        Assert.Contains("成绩&lt;90分", B.Html)
+        Assert.DoesNotContain("成绩<90分", B.Html)
     End Sub
 
     <Fact>
@@ -116,6 +121,10 @@ Public Class MailTests
         Assert.Contains("<td>T10a</td>", T.Html)
         Assert.Contains("<td>S10a</td>", T.Html)
         Assert.Equal("0", Db.Sql("select SkyRead from SkyEmail where ID=" & Id))
+        ' nobody else reads it
+        Dim Other As String = Browser.LoggedIn("S10b", "p", 1).Open("/admin/DisplayEmail.aspx?ID=" & Id)
+        Assert.DoesNotContain("通知10", Other)
+        Assert.DoesNotContain("正文", Other)
     End Sub
 
     <Fact>
@@ -133,6 +142,11 @@ Public Class MailTests
         B.Open("/admin/NewsList.aspx?currentpage=2")
         Assert.Contains(">新闻10-1</a>", B.Html)
         Assert.Contains(" 页数:[2/", B.Html)
+        ' a quote or a space in the query stays inside the page links
+        B.Open("/admin/NewsList.aspx?q=" & Uri.EscapeDataString("a""b c"))
+        Assert.Contains("newslist.aspx?q=a&quot;b c&amp;currentpage=1""", B.Html)
+        Assert.Contains("newslist.aspx?q=a\&quot;b c&amp;currentpage='+this", B.Html)
+        Assert.DoesNotContain("q=a""b", B.Html)
     End Sub
 
     <Fact>

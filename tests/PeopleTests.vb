@@ -15,16 +15,16 @@ Public Class PeopleTests
         B.Open("/admin/Admin_TeacherInfo.aspx")
         B.PostBack("DrpSearch", "", "DrpSearch", "T6D")
         Assert.Equal("T6D", B.FormFields()("TxtAddNum"))
-        B.Submit("BtnOk", "TxtAddNum", "T6D0001", "TextBox2", "李老师", "TxtByxx", "师范大学", "TextBox1", "")
-        Assert.Equal({Ok & "增加T6D0001成功"}, B.Alerts())
+        B.Submit("BtnOk", "TxtAddNum", "T6D00001", "TextBox2", "李老师", "TxtByxx", "师范大学", "TextBox1", "")
+        Assert.Equal({Ok & "增加T6D00001成功"}, B.Alerts())
         Assert.Contains("window.location='Admin_Teacher.aspx'", B.Html)
-        Assert.Equal("T6D|师范大学|T6D0001|李老师|未添", Db.Sql("select SkyDepart,SkyClass,UserPwd,UserName,UserTel from SkyTeacher where UserID='T6D0001'"))
-        Assert.Equal("admin|教师信息编辑|系统提示 增加T6D0001成功", Db.Sql("select UserID,OprTitle,OprInfo from SkyOprLog where OprInfo like '%T6D0001%'"))
+        Assert.Equal("T6D|师范大学|T6D00001|李老师|未添", Db.Sql("select SkyDepart,SkyClass,UserPwd,UserName,UserTel from SkyTeacher where UserID='T6D00001'"))
+        Assert.Equal("admin|教师信息编辑|系统提示 增加T6D00001成功", Db.Sql("select UserID,OprTitle,OprInfo from SkyOprLog where OprInfo like '%T6D00001%'"))
     End Sub
 
     <Fact>
     Public Sub AdministratorEditsTeacherGivenById()
-        Dim ID As String = Seed("insert into SkyTeacher(SkyDepart,UserID,UserPwd,UserName,UserSex) values('T6D','T6E0001','p','王老师','女')")
+        Dim ID As String = Seed("insert into SkyTeacher(SkyDepart,UserID,UserPwd,UserName,UserSex) values('T6D','T6E00001','p','王老师','女')")
         Dim B As Browser = Browser.LoggedIn("admin", "admin", 3)
         B.Open("/admin/Admin_TeacherInfo.aspx?ID=" & ID)
         Assert.Contains("readonly=""ReadOnly"" name=""TxtAddNum""", B.Html)
@@ -32,7 +32,7 @@ Public Class PeopleTests
         Assert.Contains("value=""确认修改""", B.Html)
         Assert.Equal("王老师", B.FormFields()("TextBox2"))
         B.Submit("BtnOk", "TextBox4", "男")
-        Assert.Equal({Ok & "修改T6E0001成功"}, B.Alerts())
+        Assert.Equal({Ok & "修改T6E00001成功"}, B.Alerts())
         Assert.Equal("T6D|p|王老师|男", Db.Sql("select SkyDepart,UserPwd,UserName,UserSex from SkyTeacher where ID=" & ID))
     End Sub
 
@@ -48,15 +48,25 @@ Public Class PeopleTests
 
     <Fact>
     Public Sub TeacherEditsHisOwnRecord()
-        Seed("insert into SkyTeacher(SkyDepart,UserID,UserPwd,UserName,UserTel) values('T6D','T6G0001','pw','赵老师','111')")
-        Dim B As Browser = Browser.LoggedIn("T6G0001", "pw", 2)
+        Seed("insert into SkyTeacher(SkyDepart,UserID,UserPwd,UserName,UserTel) values('T6D','T6G00001','pw','赵老师','111')")
+        Dim B As Browser = Browser.LoggedIn("T6G00001", "pw", 2)
         B.Open("/admin/Admin_TeacherEdit.aspx")
         Assert.Contains("readonly=""ReadOnly"" name=""TxtAddNum""", B.Html)
         Assert.Equal("111", B.FormFields()("TextBox6"))
         B.Submit("BtnOk", "TextBox6", "222")
-        Assert.Equal({Ok & "修改T6G0001成功"}, B.Alerts())
-        Assert.Equal("T6D|pw|赵老师|222", Db.Sql("select SkyDepart,UserPwd,UserName,UserTel from SkyTeacher where UserID='T6G0001'"))
-        Assert.Equal("T6G0001|2|教师信息修改", Db.Sql("select UserID,UserType,OprTitle from SkyOprLog where OprInfo like '%T6G0001%'"))
+        Assert.Equal({Ok & "修改T6G00001成功"}, B.Alerts())
+        Assert.Equal("T6D|pw|赵老师|222", Db.Sql("select SkyDepart,UserPwd,UserName,UserTel from SkyTeacher where UserID='T6G00001'"))
+        Assert.Equal("T6G00001|2|教师信息修改", Db.Sql("select UserID,UserType,OprTitle from SkyOprLog where OprInfo like '%T6G00001%'"))
+        ' a failed save shows its statement as text
+        Db.Sql("create trigger T6Fail before update on SkyTeacher when new.UserID='T6G00001' begin select raise(abort,'locked'); end")
+        Try
+            B.Open("/admin/Admin_TeacherEdit.aspx")
+            B.Submit("BtnOk", "TextBox8", "R&D部")
+            Assert.Contains("R&amp;D部", B.Html)
+            Assert.DoesNotContain("R&D部", B.Html)
+        Finally
+            Db.Sql("drop trigger T6Fail")
+        End Try
     End Sub
 
     <Fact>

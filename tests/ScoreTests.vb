@@ -105,6 +105,22 @@ Public Class ScoreTests
         Assert.Equal("60", F(R1 & "1"))   ' 80*10% + 80*20% + 40*30% + 60*40%
         Assert.Equal("72", F(R2 & "1"))
         Assert.Equal("0.0|0.0|0", Db.Sql("select max(ScorePs),max(ScoreZH),max(SkyAuto) from SkyScore where SkyCID='C8D'"))
+        ' a blank box or weight counts as 0
+        B.Submit("Button3", R2 & "5", "", "DrpSScore", "5", "DrpSScore2", "3", "TxTCC", "50")
+        B.Submit("Button4", R1 & "2", "", "TxtPs", "10", "TxtZy", "20", "TxtQZ", "30", "TxtQM", "")
+        F = B.FormFields()
+        Assert.Equal("0", F(R2 & "3"))
+        Assert.Equal("36", F(R1 & "1"))   ' 80*10% + 80*20% + 40*30%
+    End Sub
+
+    <Fact>
+    Public Sub ScoreListOfACourseNamedHistoryCreatesTheRowsOfStudentsWithAnApostrophe()
+        Dim Q As String = Course("J", "O''Brien").Replace("b=" & Uri.EscapeDataString("数学"), "b=History")
+        Dim B As New Browser()
+        B.Open("/admin/ScoreAdmin_ScoreSort.aspx" & Q)
+        Assert.Contains("成功增加　〖1〗人　失败操作〖0〗人！", B.Alerts().Single())
+        Assert.Contains("History", B.Html)
+        Assert.Equal("S8J1|O'Brien", Db.Sql("select UserID,UserName from SkyScore where SkyCID='C8J'"))
     End Sub
 
     <Fact>
@@ -155,16 +171,20 @@ Public Class ScoreTests
     Public Sub StudentSeesTheCoursesOfHisClassWithHisCombinedScore()
         Course("H", "张三", "李四")
         Db.Sql("insert into SkyCourse(SkyCID,SkyCName,UserID,UserName,SkyTerm,SkyDID,SkyClass) values('C8H2','语文','T8H','王老师','1','D8H','K8H')")
+        Db.Sql("insert into SkyCourse(SkyCID,SkyCName,UserID,UserName,SkyTerm,SkyDID,SkyClass) values('C8H3','英语','T8H','王老师','1','D8H','K8H')")
+        Db.Sql("insert into SkyScore(SkyCID,UserID,ScoreZH) values('C8H3','S8H1',null)")
         Scores("H", "S8H1", "88.5", "S8H2", "55")
         Dim B As Browser = Browser.LoggedIn("S8H1", "p", 1)
         B.Open("/admin/Sky_DataScore.aspx")
         Dim Rows As MatchCollection = Regex.Matches(B.Html, "<tr onmouseover.*?</tr>", RegexOptions.Singleline)
-        Assert.Equal(2, Rows.Count)
-        Assert.Contains("<td>语文</td><td>C8H2</td>", Rows(0).Value)
-        Assert.Contains("<td>暂未输入</td>", Rows(0).Value)
-        Assert.Contains("<td>数学</td><td>C8H</td>", Rows(1).Value)
-        Assert.Contains("<td title=""1"">" & Term & "</td><td title=""D8H"">信息系H</td><td title=""K8H"">八班H</td>", Rows(1).Value)
-        Assert.Contains("<td><a herf='#' title='详细信息'>88.5</a></td>", Rows(1).Value)
+        Assert.Equal(3, Rows.Count)
+        Assert.Contains("<td>英语</td><td>C8H3</td>", Rows(0).Value)
+        Assert.Contains("<td><a herf='#' title='详细信息'></a></td>", Rows(0).Value)
+        Assert.Contains("<td>语文</td><td>C8H2</td>", Rows(1).Value)
+        Assert.Contains("<td>暂未输入</td>", Rows(1).Value)
+        Assert.Contains("<td>数学</td><td>C8H</td>", Rows(2).Value)
+        Assert.Contains("<td title=""1"">" & Term & "</td><td title=""D8H"">信息系H</td><td title=""K8H"">八班H</td>", Rows(2).Value)
+        Assert.Contains("<td><a herf='#' title='详细信息'>88.5</a></td>", Rows(2).Value)
         Assert.DoesNotContain(">55<", B.Html)
     End Sub
 

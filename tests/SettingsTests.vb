@@ -28,6 +28,19 @@ Public Class SettingsTests
     End Sub
 
     <Fact>
+    Public Sub DesignShowsAModuleAddedAfterTheFlagsUnticked()
+        Db.Sql("insert into SkyMainFunc(FID,FInfo,FDir) values(99,'新模块','Style/99/')")
+        Try
+            Dim B As Browser = Browser.LoggedIn("admin", "admin", 3)
+            B.Open("/admin/Design.aspx")
+            Assert.Contains("name=""ChkSelect$2"" checked=""checked""", B.Html)
+            Assert.Contains("name=""ChkSelect$3"" />", B.Html)
+        Finally
+            Db.Sql("delete from SkyMainFunc where FID=99")
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub DesignRefusesAPageSizeThatIsNotANumber()
         Dim B As Browser = Browser.LoggedIn("admin", "admin", 3)
         Dim Logs As Integer = CInt(Db.Sql("select count(*) from SkyOprLog where OprTitle='修改过程中出现问题,修改失败!'"))
@@ -87,7 +100,7 @@ Public Class SettingsTests
             Dim B As Browser = Browser.LoggedIn("admin", "admin", 3)
             B.Open("/admin/Top.aspx")
             Assert.Contains("当前用户: admin", B.Html)
-            Assert.Contains("<a href=/ target=""_blank"" title=顶部名称><img src=/admin/Style/Open/Logo.gif", B.Html)
+            Assert.Contains("<a href=""/"" target=""_blank"" title=""顶部名称""><img src=""/admin/Style/Open/Logo.gif""", B.Html)
             Assert.Contains("SoftTopParentName('顶部名称');", B.Html)
             Assert.Contains("<i>顶部通知</i>", B.Html)
             Assert.Contains("技术支持：示范学校信息中心", B.Html)
