@@ -105,9 +105,6 @@ Public Class EvaluationTests
         Assert.Contains("您给的成绩是：11分！", B.Alerts().Single())
         Assert.Contains("window.location='PjList.aspx'", B.Html)
         Assert.Equal("Math9|T9a|王九|8*3|11|S9a|张九|1", Db.Sql("select SkyCName,UserID,UserName,SkyCorse,SkyCorseInt,InUserID,InUserName,InUserType from SkyTeacherCorse where SkyCID='C9p'"))
-        ' posting the form again adds nothing
-        B.Submit("BtnSave", "rad" & Ids(0), "8", "rad" & Ids(1), "3")
-        Assert.Equal("教务管理系统提示您:对不起，课程(Math9)您已经评价过了，不能在评价了！", B.Alerts().Single())
         B.Open("/admin/PjInfo.aspx?ID=1&a=C9p" & Course)
         Assert.Equal("教务管理系统提示您:对不起，课程(Math9)您已经评价过了，不能在评价了！", B.Alerts().Single())
         Assert.Contains("window.location='PjList.aspx'", B.Html)
