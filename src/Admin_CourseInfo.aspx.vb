@@ -507,9 +507,4 @@ Judge3:
         End If
 
     End Sub
-
-    '标题属性用单引号括起, 所以撇号也要编码
-    Private Function HtmlText(ByVal Value As String) As String
-        Return HttpUtility.HtmlEncode(Value).Replace("'", "&#39;")
-    End Function
 End Class

@@ -621,11 +621,4 @@ Public Class Admin_CourseInfoM
         Return Replace(Value, "'", "''")
     End Function
 
-    Private Function HtmlText(ByVal Value As String) As String
-        If Value Is Nothing Then Return ""
-        ' Apostrophes become &#39; because the title attribute built from this text is quoted with
-        ' single quotes.
-        Return HttpUtility.HtmlEncode(Value).Replace("'", "&#39;")
-    End Function
-
 End Class

@@ -276,7 +276,6 @@ Public Class SchoolJwSoft
         End Try
         CreateDataSet = myDataSet
         myCmd.Dispose()
-        myConn.Close()
         myConn.Dispose()
     End Function
 
@@ -306,7 +305,6 @@ Public Class SchoolJwSoft
         End Try
         CreateDataTable = myDataSet.Tables(TableName)
         myCmd.Dispose()
-        myConn.Close()
         myConn.Dispose()
     End Function
 
@@ -353,13 +351,11 @@ Public Class SchoolJwSoft
             '设定command对象所执行的T-SQL语法命令
             myCmd.CommandText = Strsql
             myCmd.ExecuteNonQuery()
-
-            '关闭与数据库的联结
-            myConn.Close()
             XCSqlOpr = 0
         Catch ex As Exception
             XCSqlOpr = 1
         Finally
+            '关闭与数据库的联结
             If Not myConn Is Nothing Then myConn.Close()
         End Try
     End Function
@@ -410,6 +406,13 @@ Public Class SchoolJwSoft
             End If
         Next
         gotTopic = Replace(Replace(Replace(Replace(gotTopic, " ", "&nbsp;"), Chr(34), "&quot;"), ">", "&gt;"), "<", "&lt;")
+    End Function
+
+    Public Function HtmlText(ByVal Value As String) As String
+        If Value Is Nothing Then Return ""
+        ' Apostrophes become &#39; because the title attribute built from this text is quoted with
+        ' single quotes.
+        Return HttpUtility.HtmlEncode(Value).Replace("'", "&#39;")
     End Function
 
     Public Function CheckQuestIsInt(ByVal Para As String) As String
@@ -657,8 +660,6 @@ Public Class SchoolJwSoft
                 XCRetReGStep = Re
             End If
             objcmd.Dispose()
-
-            objconn.Close()
 
             objconn.Dispose()
         Catch ex As Exception
