@@ -49,9 +49,7 @@ Public Class WebForm1
     ''' </summary>
     Function GetIPbyDomain(ByVal pDomain As String) As String
         Dim iphost As IPHostEntry = Dns.Resolve(pDomain)
-        ' Port 0 is never used; the endpoint only carries the address back out.
-        Dim iptmp As IPEndPoint = New IPEndPoint(iphost.AddressList(0), 0)
-        Return iptmp.Address.ToString()
+        Return iphost.AddressList(0).ToString()
     End Function
 
 End Class
