@@ -472,10 +472,10 @@ Public Class SchoolJwSoft
 
     Public Function FcInfoList(ByVal R() As DataRow, ByVal LFont As Integer, ByVal IMG As String) As String
         Dim htmlOne, htmlTwo, htmlThree, strHtml, strTitle, strSum As String
-        Dim topase As String
+        Dim strTopic As String
         Dim str As String
         Dim strFC(3) As String
-        Dim colortale As String
+        Dim strColor As String
         If UBound(R) < 0 Then
             FcInfoList = "暂无信息"
             Exit Function
@@ -495,18 +495,18 @@ Public Class SchoolJwSoft
         strHtml &= ""
         For I As Integer = 0 To UBound(R)
             strTitle = CStr(R(I).Item("Mtitle"))
-            topase = gotTopic(strTitle, LFont)
+            strTopic = gotTopic(strTitle, LFont)
 
             str = htmlOne & "<IMG Src=" & IMG & ">" & htmlTwo
 
             '.........................
-            colortale = CStr(R(I).Item("MCLR"))
-            If colortale = "#" Then
+            strColor = CStr(R(I).Item("MCLR"))
+            If strColor = "#" Then
                 strUrlOr = strFC(1) & CStr(R(I).Item("ID")) & " title=" & strTitle & strFC(2)
-                strUrlOr &= topase & strFC(3)
+                strUrlOr &= strTopic & strFC(3)
             Else
                 strUrlOr = strFC(1) & CStr(R(I).Item("ID")) & " title=" & strTitle & strFC(2) & "<FONT color='"
-                strUrlOr &= colortale & "'>" & topase & "</FONT>" & strFC(3)
+                strUrlOr &= strColor & "'>" & strTopic & "</FONT>" & strFC(3)
             End If
             '.........................................................
             str &= strUrlOr & htmlThree
@@ -519,7 +519,7 @@ Public Class SchoolJwSoft
 
     Public Function FcInfoOther(ByVal R() As DataRow, ByVal LFont As Integer, ByVal IMG As String) As String
         Dim htmlOne, htmlTwo, htmlThree, strHtml, strTitle, strSum As String
-        Dim topase As String
+        Dim strTopic As String
         Dim str As String
         Dim strFC(3) As String
         If UBound(R) < 0 Then
@@ -541,13 +541,13 @@ Public Class SchoolJwSoft
         strHtml &= ""
         For I As Integer = 0 To UBound(R)
             strTitle = "[" + R(I).Item("HType") + "]" + R(I).Item("HName")
-            topase = gotTopic(strTitle, LFont)
+            strTopic = gotTopic(strTitle, LFont)
 
             str = htmlOne & "<IMG Src=" & IMG & ">" & htmlTwo
 
             '.........................
             strUrlOr = strFC(1) & CStr(R(I).Item("ID")) & " title=" & strTitle & strFC(2)
-            strUrlOr &= topase & strFC(3)
+            strUrlOr &= strTopic & strFC(3)
             '.........................................................
             str &= strUrlOr & htmlThree
             strHtml &= str
@@ -559,7 +559,7 @@ Public Class SchoolJwSoft
 
     Public Function FcInfoOtherurl(ByVal R() As DataRow, ByVal LFont As Integer, ByVal IMG As String, ByVal Url As String) As String
         Dim htmlOne, htmlTwo, htmlThree, strHtml, strTitle, strSum As String
-        Dim topase As String
+        Dim strTopic As String
         Dim str As String
         Dim strFC(3) As String
         If UBound(R) < 0 Then
@@ -581,13 +581,13 @@ Public Class SchoolJwSoft
         strHtml &= ""
         For I As Integer = 0 To UBound(R)
             strTitle = "[" + R(I).Item("HType") + "]" + R(I).Item("HName")
-            topase = gotTopic(strTitle, LFont)
+            strTopic = gotTopic(strTitle, LFont)
 
             str = htmlOne & "<IMG Src=" & IMG & ">" & htmlTwo
 
             '.........................
             strUrlOr = strFC(1) & CStr(R(I).Item("ID")) & " title=" & strTitle & strFC(2)
-            strUrlOr &= topase & strFC(3)
+            strUrlOr &= strTopic & strFC(3)
             '.........................................................
             str &= strUrlOr & htmlThree
             strHtml &= str
@@ -598,7 +598,7 @@ Public Class SchoolJwSoft
     End Function
     Public Function FcInfoOtherurl1(ByVal R() As DataRow, ByVal LFont As Integer, ByVal IMG As String, ByVal Url As String) As String
         Dim htmlOne, htmlTwo, htmlThree, strHtml, strTitle, strSum As String
-        Dim topase As String
+        Dim strTopic As String
         Dim str As String
         Dim strFC(3) As String
         If UBound(R) < 0 Then
@@ -620,13 +620,13 @@ Public Class SchoolJwSoft
         strHtml &= ""
         For I As Integer = 0 To UBound(R)
             strTitle = "[" + R(I).Item("HType") + "]" + R(I).Item("HLD")
-            topase = gotTopic(strTitle, LFont)
+            strTopic = gotTopic(strTitle, LFont)
 
             str = htmlOne & "<IMG Src=" & IMG & ">" & htmlTwo
 
             '.........................
             strUrlOr = strFC(1) & CStr(R(I).Item("ID")) & " title=" & strTitle & strFC(2)
-            strUrlOr &= topase & strFC(3)
+            strUrlOr &= strTopic & strFC(3)
             '.........................................................
             str &= strUrlOr & htmlThree
             strHtml &= str
@@ -867,21 +867,21 @@ Public Class SchoolJwSoft
         sStr = Request.Url.ToString
         sStr = JoinChar(sStr)
         sUrl = HttpUtility.HtmlAttributeEncode(sStr)
-        Dim sP2 As String
-        sP2 = """"
+        Dim sQuote As String
+        sQuote = """"
 
         For i = CPage - PSize To CPage
             If i > 0 Then
                 If i = CPage Then
-                    iPage &= "<a href=" & sP2 & sUrl & i.ToString & sP2 & "><font color='#FF0000'>[" & i.ToString & "]</Font></a>"
+                    iPage &= "<a href=" & sQuote & sUrl & i.ToString & sQuote & "><font color='#FF0000'>[" & i.ToString & "]</Font></a>"
                 Else
-                    iPage &= "<a href=" & sP2 & sUrl & i.ToString & sP2 & ">[" & i.ToString & "]</a>"
+                    iPage &= "<a href=" & sQuote & sUrl & i.ToString & sQuote & ">[" & i.ToString & "]</a>"
                 End If
             End If
         Next
         For i = CPage + 1 To CPage + PSize
             If i <= iPCount Then
-                sNext &= "<a href=" & sP2 & sUrl & i.ToString & sP2 & ">[" & i.ToString & "]</a>"
+                sNext &= "<a href=" & sQuote & sUrl & i.ToString & sQuote & ">[" & i.ToString & "]</a>"
             End If
         Next
         '...........................
@@ -978,20 +978,20 @@ Public Class SchoolJwSoft
         sStr = Request.Url.ToString
         sStr = JoinChar(sStr)
         sUrl = HttpUtility.HtmlAttributeEncode(sStr)
-        Dim sP2 As String = """"
+        Dim sQuote As String = """"
 
         For i = CPage - PSize To CPage
             If i > 0 Then
                 If i = CPage Then
-                    iPage &= "<a href=" & sP2 & sUrl & i.ToString & sP2 & "><font color='#FF0000'>[" & i.ToString & "]</Font></a>"
+                    iPage &= "<a href=" & sQuote & sUrl & i.ToString & sQuote & "><font color='#FF0000'>[" & i.ToString & "]</Font></a>"
                 Else
-                    iPage &= "<a href=" & sP2 & sUrl & i.ToString & sP2 & ">[" & i.ToString & "]</a>"
+                    iPage &= "<a href=" & sQuote & sUrl & i.ToString & sQuote & ">[" & i.ToString & "]</a>"
                 End If
             End If
         Next
         For i = CPage + 1 To CPage + PSize
             If i <= iPCount Then
-                sNext &= "<a href=" & sP2 & sUrl & i.ToString & sP2 & ">[" & i.ToString & "]</a>"
+                sNext &= "<a href=" & sQuote & sUrl & i.ToString & sQuote & ">[" & i.ToString & "]</a>"
             End If
         Next
         '...........................
@@ -1128,30 +1128,30 @@ Public Class SchoolJwSoft
     Public Function CreateDataYMD(ByVal DName As String) As DataTable
 
         ' Creating   a   DataTable.
-        Dim dtWelcome As DataTable = New DataTable(DName)
+        Dim dtYMD As DataTable = New DataTable(DName)
 
         Dim dataColumn As DataColumn
         dataColumn = New DataColumn("ID", GetType(System.Int32))
         ' Adding the Column to the DataTable.
-        dtWelcome.Columns.Add(dataColumn)
+        dtYMD.Columns.Add(dataColumn)
 
         dataColumn = New DataColumn("dayName", GetType(System.String))
         ' Adding the Column to the DataTable.
-        dtWelcome.Columns.Add(dataColumn)
+        dtYMD.Columns.Add(dataColumn)
 
         dataColumn = New DataColumn("dayvalue", GetType(System.String))
         ' Adding the Column to the DataTable.
-        dtWelcome.Columns.Add(dataColumn)
+        dtYMD.Columns.Add(dataColumn)
 
         dataColumn = New DataColumn("daydiv", GetType(System.String))
         ' Adding the Column to the DataTable.
-        dtWelcome.Columns.Add(dataColumn)
+        dtYMD.Columns.Add(dataColumn)
 
         dataColumn = New DataColumn("dayNum", GetType(System.Int32))
         ' Adding the Column to the DataTable.
-        dtWelcome.Columns.Add(dataColumn)
+        dtYMD.Columns.Add(dataColumn)
 
-        Return dtWelcome
+        Return dtYMD
     End Function
     '结束定义内部函数的开始
 
@@ -1431,21 +1431,21 @@ Public Class SchoolJwSoft
         sStr = Request.Url.ToString
         sStr = JoinChar(sStr)
         sUrl = HttpUtility.HtmlAttributeEncode(sStr)
-        Dim sP2 As String
-        sP2 = """"
+        Dim sQuote As String
+        sQuote = """"
 
         For i = CPage - PSize To CPage
             If i > 0 Then
                 If i = CPage Then
-                    iPage &= "<a href=" & sP2 & sUrl & i.ToString & sP2 & "><font color='#FF0000'>[" & i.ToString & "]</Font></a>"
+                    iPage &= "<a href=" & sQuote & sUrl & i.ToString & sQuote & "><font color='#FF0000'>[" & i.ToString & "]</Font></a>"
                 Else
-                    iPage &= "<a href=" & sP2 & sUrl & i.ToString & sP2 & ">[" & i.ToString & "]</a>"
+                    iPage &= "<a href=" & sQuote & sUrl & i.ToString & sQuote & ">[" & i.ToString & "]</a>"
                 End If
             End If
         Next
         For i = CPage + 1 To CPage + PSize
             If i <= iPCount Then
-                sNext &= "<a href=" & sP2 & sUrl & i.ToString & sP2 & ">[" & i.ToString & "]</a>"
+                sNext &= "<a href=" & sQuote & sUrl & i.ToString & sQuote & ">[" & i.ToString & "]</a>"
             End If
         Next
         '...........................
