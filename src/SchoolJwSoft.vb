@@ -639,7 +639,6 @@ Public Class SchoolJwSoft
 
         Dim objconn As OleDb.OleDbConnection
         Try
-            Dim strTemp As String
             Dim strConDB As String
             Dim objcmd As OleDb.OleDbCommand
             Dim Re As Object
@@ -650,8 +649,7 @@ Public Class SchoolJwSoft
 
             objcmd = New OleDb.OleDbCommand
             objcmd.Connection = objconn
-            strTemp = Str
-            objcmd.CommandText = strTemp
+            objcmd.CommandText = Str
             Re = objcmd.ExecuteScalar
 
             If IsDBNull(Re) Then
@@ -781,7 +779,7 @@ Public Class SchoolJwSoft
 
         '读取帮助信息
         '..........................................................................
-        Url = Request.CurrentExecutionFilePath.ToString.ToString.ToLower()
+        Url = Request.CurrentExecutionFilePath.ToLower()
         Url = Url.Replace("\", "/").Trim("/"c)
         UrlH = Url.Split("/"c)
         Url = UrlH(UBound(UrlH))
@@ -818,7 +816,6 @@ Public Class SchoolJwSoft
         '建立Connection对象的实例
         Dim iPage As String
         Dim ispage As String
-        Dim sTemp As String
         Dim sNext As String
         Dim iLen1 As Integer, PSize As Integer
         Dim sStr As String
@@ -838,15 +835,14 @@ Public Class SchoolJwSoft
         Dim sSpace As String
         sSpace = Session(SkySpage)
         If sSpace Is Nothing Then
-            sSpace = 10
+            sSpace = PageSizeAll
         End If
         DataShow.PageSize = sSpace       '设定每页显示的个数
         PSize = 5   '每页个数
         nPage = CPage
         '.................................................................................
         allcount = XCRetReGStep(SQL)
-        sTemp = allcount
-        iLen1 = CInt(sTemp)
+        iLen1 = CInt(allcount)
         iPCount = iLen1
         If (iLen1 Mod sSpace = 0) Then
             iPCount = iLen1 / sSpace
@@ -933,7 +929,6 @@ Public Class SchoolJwSoft
         '建立Connection对象的实例
         Dim iPage As String
         Dim ispage As String
-        Dim sTemp As String
         Dim sNext As String
         Dim iLen1 As Integer, PSize As Integer
         Dim sStr As String
@@ -956,8 +951,7 @@ Public Class SchoolJwSoft
         nPage = CPage
         '.................................................................................
         allcount = XCRetReGStep(SQL)
-        sTemp = allcount
-        iLen1 = CInt(sTemp)
+        iLen1 = CInt(allcount)
         iPCount = iLen1
         If (iLen1 Mod sSpace = 0) Then
             iPCount = iLen1 / sSpace
@@ -1156,12 +1150,10 @@ Public Class SchoolJwSoft
     '结束定义内部函数的开始
 
     Public Function ButtonStyle(ByVal title As String, ByVal url As String) As String
-        Dim sTitle As String
-        sTitle = title
         Dim ButtonStyle1 As String
 
         ButtonStyle1 = "<input onClick=""window.location.href='" & url & "';" & """"
-        ButtonStyle1 &= "  title=" & title & "  value=" & sTitle & " "
+        ButtonStyle1 &= "  title=" & title & "  value=" & title & " "
         ButtonStyle1 &= " type='button' name='Submit1' onMouseOut=""this.className='buttonclickblur'"" onMouseOver=""this.className='buttonclickfocus'"""
         ButtonStyle1 &= " class='buttonclickblur'>"
         ButtonStyle = ButtonStyle1
@@ -1254,7 +1246,7 @@ Public Class SchoolJwSoft
             tStr = ""
             For i = 0 To DS.Columns.Count - 1
                 If DS.Columns(i).Visible = True Then
-                    tStr += CStr(DS.Items(j).Cells(i).Text.ToString) + Chr(9)
+                    tStr += DS.Items(j).Cells(i).Text + Chr(9)
 
                 End If
             Next
@@ -1385,7 +1377,6 @@ Public Class SchoolJwSoft
         '建立Connection对象的实例
         Dim iPage As String
         Dim ispage As String
-        Dim sTemp As String
         Dim sNext As String
         Dim iLen1 As Integer, PSize As Integer
         Dim sStr As String
@@ -1409,8 +1400,7 @@ Public Class SchoolJwSoft
         nPage = CPage
         '.................................................................................
         allcount = XCRetReGStep(SQL)
-        sTemp = allcount
-        iLen1 = CInt(sTemp)
+        iLen1 = CInt(allcount)
         iPCount = iLen1
         If (iLen1 Mod sSpace = 0) Then
             iPCount = iLen1 / sSpace
