@@ -36,7 +36,7 @@ Public Class BoxIn
         If Page.IsPostBack = False Then
             Call JwcLogin()
             Call InitUser()
-            CType(ListUser, WebControls.WebControl).Attributes.Add("ondblclick", "if (this.selectedIndex>=0){addit(this.options[this.selectedIndex].value);}")
+            ListUser.Attributes.Add("ondblclick", "if (this.selectedIndex>=0){addit(this.options[this.selectedIndex].value);}")
         End If
     End Sub
 
@@ -74,9 +74,9 @@ Public Class BoxIn
         aUserType = CStr(session(SkyUserType))
         aUserID = CStr(session(SkyUserID))
         If CDbl(aUserType) = 2 Then
-            aSkyTot = CInt(1)
+            aSkyTot = 1
         Else
-            aSkyTot = CInt(2)
+            aSkyTot = 2
         End If
         aSuccess = 0 : aError = 0
         ReDim aStr(10)
@@ -97,12 +97,12 @@ Public Class BoxIn
                 If aResult = 0 Then aSuccess = aSuccess + 1 Else aError = aError + 1 : Response.Write(Server.HtmlEncode(SField))
             Next
 
-            msg = "发送内部信息提示\n" & "共发送信息〖" & CInt(aSuccess + aError) & "〗条\n"
+            msg = "发送内部信息提示\n" & "共发送信息〖" & (aSuccess + aError) & "〗条\n"
             msg = msg & "成功发送〖" & aSuccess.ToString & _
                 "〗条\n失败发送〖" & aError.ToString & "〗条"
             If aError <> 0 Then msg = msg & "\n您可能没有写发送标题或内容！"
             Call UserOprLog("批量发送信息", msg)
-            LiteralScript.Text = CType(ShowMess(msg, ShowUrlDef), String)
+            LiteralScript.Text = ShowMess(msg, ShowUrlDef)
         End If
     End Sub
 

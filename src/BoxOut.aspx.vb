@@ -94,7 +94,7 @@ Public Class BoxOut
         aUserType = XCSqlOpr(aId)
         If aUserType = 0 Then
             SkyLog = "删除信箱信息成功!"
-            LiteralScript.Text = CType(ShowMess(SkyLog, ShowUrlDef), String)
+            LiteralScript.Text = ShowMess(SkyLog, ShowUrlDef)
         Else
             SkyLog = "删除信箱信息失败！"
             LiteralScript.Text = ShowMessage(SkyLog)
