@@ -71,7 +71,7 @@ Public Class BoxOut
 
     Private Sub BtnDel_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles BtnDel.Click
         Dim aMyCheck As New CheckBox, aStr As String, aMyFolder As DataGridItem
-        Dim aId As String, aUserType As Integer
+        Dim aId As String, i As Integer
         Dim aArray() As String
 
         For Each aMyFolder In DataArtList.Items
@@ -87,12 +87,12 @@ Public Class BoxOut
         End If
         aArray = aId.Split("*"c)
         aId = "Delete From SkyEmail Where"
-        For aUserType = 0 To UBound(aArray) - 1
-            aId = aId & " ID=" & aArray(aUserType).ToString & " or"
+        For i = 0 To UBound(aArray) - 1
+            aId = aId & " ID=" & aArray(i).ToString & " or"
         Next
         aId = aId.Substring(0, aId.Length - 3)
-        aUserType = XCSqlOpr(aId)
-        If aUserType = 0 Then
+        i = XCSqlOpr(aId)
+        If i = 0 Then
             SkyLog = "删除信箱信息成功!"
             LiteralScript.Text = ShowMess(SkyLog, ShowUrlDef)
         Else
