@@ -45,7 +45,7 @@ Public Class NewsList
     End Sub
 
     Private Function ShowFpage()
-        Dim DisplayLimit As String
+        Dim CurrentPage As String
         Dim SqlStr(4) As String
         Dim TName As String
         ''''''''''''''''
@@ -55,7 +55,7 @@ Public Class NewsList
         SqlStr(3) = TName
         SqlStr(4) = "id"
         ''''''''''''''''
-        DisplayLimit = DisPlayUrlPageCurrent()
-        DataGridPage1(DataArtList, SqlStr, LiteralFY, CInt(DisplayLimit))
+        CurrentPage = DisPlayUrlPageCurrent()
+        DataGridPage1(DataArtList, SqlStr, LiteralFY, CInt(CurrentPage))
     End Function
 End Class
