@@ -90,13 +90,13 @@ Partial Class StudentSendBox
         If TArray(1) <> "" Then
             Dim Email As String() = TArray(1).Split(",") '将字符串分解成数组
             Dim MySql As String
-            Dim MySqlNewsClass As String
-            MySqlNewsClass = "SkyEmail"  '存放表名
+            Dim MySqlTable As String
+            MySqlTable = "SkyEmail"  '存放表名
             Dim i, k As Integer
 
             For i = 0 To UBound(Email)
 
-                MySql = "Insert into " & MySqlNewsClass & "(SkyName,SkyInfo"
+                MySql = "Insert into " & MySqlTable & "(SkyName,SkyInfo"
                 MySql = MySql & ",SkyFromT,SkyFrom,SkyTot,SkyTo,SkyIP) Values('"
                 MySql = MySql & Replace(TArray(2), "'", "''") & "','" & Replace(TArray(3), "'", "''") & "'," & MySkyStudentType & ",'" & MySkyStudentID & "',"
                 MySql = MySql & SkyTot & ",'" & Replace(Email(i), "'", "''") & "','" & TArray(4) & "')"
