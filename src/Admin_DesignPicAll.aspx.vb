@@ -31,23 +31,23 @@ Partial Class Admin_DesignPicAll
         If Me.Page.IsPostBack = False Then '第一次装载时执行
             BtnOk.Attributes.Add("onclick", "return Jslanvevan();")
             Dim sDs As New DataSet()
-            Dim aa As String
-            Dim bb As String
-            Dim cc As String
+            Dim PicPath As String
+            Dim ItemText As String
+            Dim SqlStr As String
             Dim Jsstr As String = "SkyMainFunc"
-            cc = "Select * From " & Jsstr & " Order By FID Asc"
-            sDs = CreateDataSet(cc, Jsstr)
+            SqlStr = "Select * From " & Jsstr & " Order By FID Asc"
+            sDs = CreateDataSet(SqlStr, Jsstr)
             For index = 0 To sDs.Tables(Jsstr).Rows.Count - 1
-                bb = ""
-                aa = ""
-                bb = sDs.Tables(Jsstr).Rows(index).Item("FInfo")
-                aa = sDs.Tables(Jsstr).Rows(index).Item("FDir")
+                ItemText = ""
+                PicPath = ""
+                ItemText = sDs.Tables(Jsstr).Rows(index).Item("FInfo")
+                PicPath = sDs.Tables(Jsstr).Rows(index).Item("FDir")
                 ' FDir must end with a separator: "Blue/" gives "Blue/Images/Top.jpg".
-                aa = aa & "Images/" & "Top.jpg"
-                bb = bb & "<br>" & "<img Src='" & aa & "' alt='" & aa & "' width=595 height=100>"
+                PicPath = PicPath & "Images/" & "Top.jpg"
+                ItemText = ItemText & "<br>" & "<img Src='" & PicPath & "' alt='" & PicPath & "' width=595 height=100>"
                 ' FInfo now holds the caption plus the banner markup and becomes the radio label.
-                sDs.Tables(Jsstr).Rows(index).Item("FInfo") = bb
-                sDs.Tables(Jsstr).Rows(index).Item("FDir") = aa
+                sDs.Tables(Jsstr).Rows(index).Item("FInfo") = ItemText
+                sDs.Tables(Jsstr).Rows(index).Item("FDir") = PicPath
             Next
             RadList.DataSource = sDs
             RadList.DataTextField = "Finfo"
@@ -60,12 +60,12 @@ Partial Class Admin_DesignPicAll
     End Sub
 
     Private Sub BtnOk_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles BtnOk.Click
-        Dim aa As String
-        Dim bb As String
+        Dim SelValue As String
+        Dim StyleID As String
         ' The value is the row's FID, passed on as ID.
-        aa = RadList.Items.Item(RadList.SelectedIndex).Value
-        bb = aa.Trim(" ")
-        Response.Redirect("Admin_DesignPicAllUp.aspx?ID=" & bb)
+        SelValue = RadList.Items.Item(RadList.SelectedIndex).Value
+        StyleID = SelValue.Trim(" ")
+        Response.Redirect("Admin_DesignPicAllUp.aspx?ID=" & StyleID)
     End Sub
 
 

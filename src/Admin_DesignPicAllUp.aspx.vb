@@ -46,14 +46,14 @@ Partial Class Admin_DesignPicAllUp
     End Function
 
     Private Sub BtnUp_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles BtnUp.Click
-        Dim aa As String = InitPic()
-        If aa = "" OrElse m_file.PostedFile Is Nothing OrElse m_file.PostedFile.ContentLength = 0 Then
+        Dim PicPath As String = InitPic()
+        If PicPath = "" OrElse m_file.PostedFile Is Nothing OrElse m_file.PostedFile.ContentLength = 0 Then
             SkyLog = "请选择风格并选择要上传的图片!"
             LiteralScript.Text = ShowMessage(SkyLog)
             Exit Sub
         End If
         Try
-            m_file.PostedFile.SaveAs(Server.MapPath(aa))
+            m_file.PostedFile.SaveAs(Server.MapPath(PicPath))
             SkyLog = "上传风格图片成功!"
         Catch ex As Exception
             SkyLog = "上传风格图片失败!"
