@@ -26,7 +26,6 @@ Partial Class Admin_DesignPicAll
 
     Private Sub Page_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         Dim index As Integer
-        Dim ua As String()
         ' Binding only on first load keeps the user's choice across the postback.
         If Me.Page.IsPostBack = False Then '第一次装载时执行
             BtnOk.Attributes.Add("onclick", "return Jslanvevan();")
