@@ -75,38 +75,38 @@ Public Class StudentBox
     '------------------------------------------------------------------------------------销毁
     Private Sub BtnDel_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles BtnDel.Click
         '获取所选择的id值
-        Dim Rid As New CheckBox
+        Dim Chk As New CheckBox
         Dim tx As String
-        Dim ta As DataGridItem
-        Dim gh As String
+        Dim GridItem As DataGridItem
+        Dim DelStr As String
         Dim i As Integer
-        Dim ii() As String
-        For Each ta In DataArtList.Items
-            Rid = CType(ta.FindControl("ChkSelect"), CheckBox)
-            If Rid.Checked Then '判断是否被选择
-                tx = Long.Parse(Rid.ToolTip.ToString, Globalization.NumberStyles.Integer, Globalization.CultureInfo.InvariantCulture).ToString(Globalization.CultureInfo.InvariantCulture) '记录ID
-                gh = gh + tx + "*"
+        Dim IdArray() As String
+        For Each GridItem In DataArtList.Items
+            Chk = CType(GridItem.FindControl("ChkSelect"), CheckBox)
+            If Chk.Checked Then '判断是否被选择
+                tx = Long.Parse(Chk.ToolTip.ToString, Globalization.NumberStyles.Integer, Globalization.CultureInfo.InvariantCulture).ToString(Globalization.CultureInfo.InvariantCulture) '记录ID
+                DelStr = DelStr + tx + "*"
             End If
         Next
-        If gh = "" Then
+        If DelStr = "" Then
             Response.Write(ShowMessage("请选择要删除的记录"))
             Exit Sub
         End If
-        ii = gh.Split("*"c)
+        IdArray = DelStr.Split("*"c)
 
         '组合要删除的id
-        gh = "Delete From SkyEmail Where"
-        For i = 0 To (UBound(ii) - 1)
-            gh = gh & " ID=" & ii(i).ToString & " or"
+        DelStr = "Delete From SkyEmail Where"
+        For i = 0 To (UBound(IdArray) - 1)
+            DelStr = DelStr & " ID=" & IdArray(i).ToString & " or"
         Next
-        gh = gh.Substring(0, gh.Length - 3)
+        DelStr = DelStr.Substring(0, DelStr.Length - 3)
         '执行sql删除
-        i = XCSqlOpr(gh)
+        i = XCSqlOpr(DelStr)
         If i = 0 Then
             LiteralScript.Text = ShowMess("删除成功!", ShowUrlDef())
         Else
             LiteralScript.Text = ShowMessage("删除失败!")
-            Response.Write(gh)
+            Response.Write(DelStr)
         End If
 
     End Sub
