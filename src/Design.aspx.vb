@@ -160,14 +160,14 @@ Public Class Admin_Design
         If i = 0 Then
             Dim mySQLSTR As String
             Dim mydataset As New DataSet
-            Dim myTbc, myTba As String
+            Dim myColName, myColValue As String
             SqlTbname = "SkyAdmin"
             mySQLSTR = "Select top 1 * From " & SqlTbname & " Order By ID Asc"
             mydataset = CreateDataSet(mySQLSTR, SqlTbname)
             For j = 0 To mydataset.Tables(SqlTbname).Columns.Count - 1
-                myTbc = mydataset.Tables(SqlTbname).Columns(j).ToString
-                myTba = mydataset.Tables(SqlTbname).Rows(0).Item(j).ToString
-                Application(myTbc) = myTba
+                myColName = mydataset.Tables(SqlTbname).Columns(j).ToString
+                myColValue = mydataset.Tables(SqlTbname).Rows(0).Item(j).ToString
+                Application(myColName) = myColValue
             Next
             Session(SkySpage) = SName(4)  '学校网址
             Session(SchoolName) = SName(3)
