@@ -56,7 +56,7 @@ Partial Public Class Admin_Power : Inherits SchoolJwSoft
 
             '修改 绑定的数据
             Dim TmpB As String
-            TmpB = CType(e.Item.Cells(4).Text, String).ToString()
+            TmpB = e.Item.Cells(4).Text
             e.Item.Cells(4).Text = UserTypeToStr(TmpB)
 
         End If
@@ -64,15 +64,15 @@ Partial Public Class Admin_Power : Inherits SchoolJwSoft
     Private Sub DataArtList_ItemCommand(ByVal source As Object, ByVal e As System.Web.UI.WebControls.DataGridCommandEventArgs) Handles DataArtList.ItemCommand
 
         Dim CMID As String
-        CMID = CType(e.Item.Cells(0).Text, String).ToString()
+        CMID = e.Item.Cells(0).Text
 
         If e.CommandName.ToLower() = "modify" Then
             Btn2.Enabled = True
 
-            TxtTerm2.Text = CType(e.Item.Cells(2).Text, String).Trim() 'UserName
+            TxtTerm2.Text = e.Item.Cells(2).Text.Trim() 'UserName
             Dim TmpB As String
             Dim i As Integer
-            TmpB = CType(e.Item.Cells(3).Text, String).Trim() 'UserType
+            TmpB = e.Item.Cells(3).Text.Trim() 'UserType
             DropUserType2.ClearSelection()
             For i = 0 To DropUserType2.Items.Count - 1
                 If DropUserType2.Items(i).Value = TmpB Then
@@ -107,7 +107,7 @@ Partial Public Class Admin_Power : Inherits SchoolJwSoft
         For Each Item In DataArtList.Items
             ChkSelect = CType(Item.FindControl("ChkSelect"), CheckBox)
             If ChkSelect.Checked Then
-                ReturnClassID = CType(ChkSelect.ToolTip, String).ToString()
+                ReturnClassID = ChkSelect.ToolTip
                 KDID = KDID & ReturnClassID & "*"
             End If
         Next
