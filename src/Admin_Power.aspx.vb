@@ -102,13 +102,13 @@ Partial Public Class Admin_Power : Inherits SchoolJwSoft
         Dim KDID As String
         Dim Item As DataGridItem
         Dim ChkSelect As New CheckBox
-        Dim ReturnClassID As String
+        Dim AdminUserID As String
 
         For Each Item In DataArtList.Items
             ChkSelect = CType(Item.FindControl("ChkSelect"), CheckBox)
             If ChkSelect.Checked Then
-                ReturnClassID = ChkSelect.ToolTip
-                KDID = KDID & ReturnClassID & "*"
+                AdminUserID = ChkSelect.ToolTip
+                KDID = KDID & AdminUserID & "*"
             End If
         Next
         If KDID = "" Then
