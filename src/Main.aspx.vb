@@ -52,23 +52,23 @@ Public Class Main
             Exit Sub
         End If
         ''''''''''''''''''''''''''''''''''''''''''''''''
-        Dim MyD100 As DataTable
+        Dim Dt As DataTable
         ''''''''''''''''''''''''''
         TName = "Skyadmin"
         Sql = "Select * From " & TName
-        MyD100 = New DataTable
-        MyD100 = CreateDataTable(Sql, TName)
+        Dt = New DataTable
+        Dt = CreateDataTable(Sql, TName)
         ''''''''''''
-        If MyD100.Rows.Count = 0 Then
-            MyD100.Dispose()
+        If Dt.Rows.Count = 0 Then
+            Dt.Dispose()
             Exit Sub
         End If
         ''''''''''''
-        LiteralBQ.Text = XcIsDBNull(MyD100.Rows(0)("Sbanquan")) & Sky
-        LiteralIMG.Text = "<IMG Src='" & XcIsDBNull(MyD100.Rows(0)("Stel")) & "'>"
-        LiteralTitle.Text = XcIsDBNull(MyD100.Rows(0)("SchoolName")) & _
-        ChrW(28165) & XcIsDBNull(MyD100.Rows(0)("SLIc"))
+        LiteralBQ.Text = XcIsDBNull(Dt.Rows(0)("Sbanquan")) & Sky
+        LiteralIMG.Text = "<IMG Src='" & XcIsDBNull(Dt.Rows(0)("Stel")) & "'>"
+        LiteralTitle.Text = XcIsDBNull(Dt.Rows(0)("SchoolName")) & _
+        ChrW(28165) & XcIsDBNull(Dt.Rows(0)("SLIc"))
         ''''''''''''
-        MyD100.Dispose()
+        Dt.Dispose()
     End Sub
 End Class
