@@ -96,15 +96,15 @@ Public Class Admin_TeacherInfo
         If DepartSet.Tables(TName).Rows.Count <> 0 Then
             DrpSearch.Items.Clear()
             Dim i As Integer
-            Dim NewIetm As New ListItem
-            NewIetm.Text = "请选择院系"
-            NewIetm.Value = "0"
-            DrpSearch.Items.Add(NewIetm)
+            Dim NewItem As New ListItem
+            NewItem.Text = "请选择院系"
+            NewItem.Value = "0"
+            DrpSearch.Items.Add(NewItem)
             For i = 0 To DepartSet.Tables(TName).Rows.Count - 1
-                NewIetm = New ListItem
-                NewIetm.Text = DepartSet.Tables(TName).Rows(i)("SkyDepart")
-                NewIetm.Value = DepartSet.Tables(TName).Rows(i)("SkyDID")
-                DrpSearch.Items.Add(NewIetm)
+                NewItem = New ListItem
+                NewItem.Text = DepartSet.Tables(TName).Rows(i)("SkyDepart")
+                NewItem.Value = DepartSet.Tables(TName).Rows(i)("SkyDID")
+                DrpSearch.Items.Add(NewItem)
             Next
         End If
     End Sub
