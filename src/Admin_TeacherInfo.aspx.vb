@@ -242,18 +242,18 @@ Public Class Admin_TeacherInfo
 
     'eg:把1转换成001 5 -> 005
     Private Function NumTostr(ByVal I As Integer) As String
-        Dim w1 As String = I.ToString
-        Select Case w1.Length
+        Dim Mystr As String = I.ToString
+        Select Case Mystr.Length
             Case 1 ' 5 -> 005 按照学号位数排序
-                w1 = "000" & w1
+                Mystr = "000" & Mystr
             Case 2
-                w1 = "00" & w1
+                Mystr = "00" & Mystr
             Case 3
-                w1 = "0" & w1
+                Mystr = "0" & Mystr
             Case 4
-                w1 = "" & w1
+                Mystr = "" & Mystr
         End Select
-        Return w1
+        Return Mystr
     End Function
 
     Protected WithEvents TextBox6 As System.Web.UI.WebControls.TextBox 'UserTel 手机号码
