@@ -113,10 +113,9 @@ Public Class Admin_StudentInfo
             SqlDepart = XcIsDBNull(MyDt.Rows(0).Item("SkyClass"))
 
             DrpBj.ClearSelection()
-            Dim I2 As Integer
-            For I2 = 0 To DrpBj.Items.Count - 1
-                If DrpBj.Items(I2).Value = SqlDepart Then
-                    DrpBj.Items(I2).Selected = True
+            For I = 0 To DrpBj.Items.Count - 1
+                If DrpBj.Items(I).Value = SqlDepart Then
+                    DrpBj.Items(I).Selected = True
                     Exit For
                 End If
             Next
