@@ -75,12 +75,12 @@ Public Class Admin_StudentInfo
             Dim SkyID As String
             SkyID = SkyReplaceBad(Request.QueryString("ID"))
             If SkyID <> "" Then
-                Call InitTeacherInfo(SkyID)
+                Call InitStudentInfo(SkyID)
                 BtnOk.Text = "确认修改"
             End If
         End If
     End Sub
-    Private Function InitTeacherInfo(ByVal ID As String)
+    Private Function InitStudentInfo(ByVal ID As String)
         Dim SqlStr As String
         Dim TbName As String
         TbName = "SkyStudent"

@@ -62,7 +62,7 @@ Public Class StudentMInfo
 
             Dim ID As String = CType(Session(SkyUserID), String)
             If ID <> "" Then
-                InitTeacherInfo(ID)
+                InitStudentInfo(ID)
                 BtnOk.Text = "确认修改"
             End If
         End If
@@ -75,7 +75,7 @@ Public Class StudentMInfo
         Return Value.Replace("'", "''")
     End Function
 
-    Private Function InitTeacherInfo(ByVal ID As String)
+    Private Function InitStudentInfo(ByVal ID As String)
         Dim Sql As String
         Dim dt As DataTable
         Dim TName As String
