@@ -168,27 +168,27 @@ Public Class StudentMInfo
     End Sub
 
     Private Sub BtnOk_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles BtnOk.Click
-        Dim TeacherSaveInfo(20) As String
+        Dim StudentInfo(20) As String
 
-        TeacherSaveInfo(1) = DrpSearch.Items(DrpSearch.SelectedIndex).Value
-        TeacherSaveInfo(2) = DrpBj.Items(DrpBj.SelectedIndex).Value
-        TeacherSaveInfo(3) = TxtAddNum.Text.ToString.Trim(ChrW(0))
-        If TeacherSaveInfo(1) = "0" Or CDbl(TeacherSaveInfo(2)) = 0 Then
+        StudentInfo(1) = DrpSearch.Items(DrpSearch.SelectedIndex).Value
+        StudentInfo(2) = DrpBj.Items(DrpBj.SelectedIndex).Value
+        StudentInfo(3) = TxtAddNum.Text.ToString.Trim(ChrW(0))
+        If StudentInfo(1) = "0" Or CDbl(StudentInfo(2)) = 0 Then
             LiteralScript.Text = ShowMessage("必须选择学生班级等信息")
             Exit Sub
         End If
 
 
-        If TeacherSaveInfo(3).Length < 8 Then
+        If StudentInfo(3).Length < 8 Then
             LiteralScript.Text = ShowMessage("学生编号必须是8位")
             Exit Sub
         End If
-        TeacherSaveInfo(6) = TxtXZ.Text.ToString.Trim(ChrW(0))
-        TeacherSaveInfo(7) = TxtXL.Text.ToString.Trim(ChrW(0))
-        TeacherSaveInfo(8) = TxtMZ.Text.ToString.Trim(ChrW(0))
-        TeacherSaveInfo(9) = TxtInDate.Text.ToString.Trim(ChrW(0))
-        TeacherSaveInfo(11) = DrpSearch.Items(DrpSearch.SelectedIndex).Text
-        TeacherSaveInfo(12) = TxtByxx.Text.Trim
+        StudentInfo(6) = TxtXZ.Text.ToString.Trim(ChrW(0))
+        StudentInfo(7) = TxtXL.Text.ToString.Trim(ChrW(0))
+        StudentInfo(8) = TxtMZ.Text.ToString.Trim(ChrW(0))
+        StudentInfo(9) = TxtInDate.Text.ToString.Trim(ChrW(0))
+        StudentInfo(11) = DrpSearch.Items(DrpSearch.SelectedIndex).Text
+        StudentInfo(12) = TxtByxx.Text.Trim
 
 
         Dim StudentDetailInfo(20) As String
@@ -197,10 +197,10 @@ Public Class StudentMInfo
         StudentDetailInfo(1) = TextBox1.Text.ToString
         StudentDetailInfo(2) = TextBox2.Text.ToString
         If StudentDetailInfo(1) = "" Then
-            StudentDetailInfo(1) = TeacherSaveInfo(3)
+            StudentDetailInfo(1) = StudentInfo(3)
         End If
         If StudentDetailInfo(2) = "" Then
-            StudentDetailInfo(2) = TeacherSaveInfo(3)
+            StudentDetailInfo(2) = StudentInfo(3)
         End If
 
         For I = 3 To 16
@@ -221,7 +221,7 @@ Public Class StudentMInfo
         Dim IY As Integer = 0
         Dim MyForm As String
         Dim SF As Single
-        MyForm = TeacherSaveInfo(3)
+        MyForm = StudentInfo(3)
         Dim TID As String
         TID = TxtAddNum.ToolTip.ToString
         TName = "SkyStudent"
@@ -230,15 +230,15 @@ Public Class StudentMInfo
 
 
             ISql = "Update " & TName & " Set "
-            ISql = ISql & " SkyDepart='" & SqlStr(TeacherSaveInfo(1)) & "'"
-            ISql = ISql & ",UserID='" & SqlStr(TeacherSaveInfo(3)) & "'"
+            ISql = ISql & " SkyDepart='" & SqlStr(StudentInfo(1)) & "'"
+            ISql = ISql & ",UserID='" & SqlStr(StudentInfo(3)) & "'"
             ISql = ISql & ",UserPwd='" & SqlStr(StudentDetailInfo(1)) & "'"
             ISql = ISql & ",UserName='" & SqlStr(StudentDetailInfo(2)) & "'"
             ISql = ISql & ",UserInd='" & StudentDetailInfo(3) & "'"
-            ISql = ISql & ",UserXZ='" & SqlStr(TeacherSaveInfo(6)) & "'"
-            ISql = ISql & ",UserCS='" & SqlStr(TeacherSaveInfo(7)) & "'"
-            ISql = ISql & ",UserMz='" & SqlStr(TeacherSaveInfo(8)) & "'"
-            ISql = ISql & ",UserIn='" & SqlStr(TeacherSaveInfo(9)) & "'"
+            ISql = ISql & ",UserXZ='" & SqlStr(StudentInfo(6)) & "'"
+            ISql = ISql & ",UserCS='" & SqlStr(StudentInfo(7)) & "'"
+            ISql = ISql & ",UserMz='" & SqlStr(StudentInfo(8)) & "'"
+            ISql = ISql & ",UserIn='" & SqlStr(StudentInfo(9)) & "'"
             ISql = ISql & ",UserSex='" & StudentDetailInfo(4) & "'"
             ISql = ISql & ",UserAge='" & StudentDetailInfo(5) & "'"
             ISql = ISql & ",UserTel='" & StudentDetailInfo(6) & "'"
@@ -255,9 +255,9 @@ Public Class StudentMInfo
             ISql = ISql & " Where UserID='" & SqlStr(TID) & "'"
             SF = XCSqlOpr(ISql)
             If SF = 0 Then
-                ShowStr = "系统提示 修改" & TeacherSaveInfo(3) & "成功"
+                ShowStr = "系统提示 修改" & StudentInfo(3) & "成功"
             Else
-                ShowStr = "系统提示 修改" & TeacherSaveInfo(3) & "失败"
+                ShowStr = "系统提示 修改" & StudentInfo(3) & "失败"
                 Response.Write(Server.HtmlEncode(ISql))
                 Response.End()
             End If
@@ -267,18 +267,18 @@ Public Class StudentMInfo
             ISql = "Insert Into " & TName & "(SkyDepart,SkyClass,UserID,UserPwd,UserName,UserInd"
             ISql = ISql & ",UserXZ,UserCS,UserMz,UserIn,UserSex,"
             ISql = ISql & "UserAge,UserTel,UserEMail,WorkDw,WorkZw,WorkAddr,WorkTel,FamilyAddr,FamilyTel,UserZZmm,UserPic,WorkPost,SkyIP) Values('"
-            ISql = ISql & SqlStr(TeacherSaveInfo(1)) & "','" & SqlStr(TeacherSaveInfo(2)) & "','" & SqlStr(MyForm) & "','" & SqlStr(StudentDetailInfo(1)) & "','" & SqlStr(StudentDetailInfo(2)) & "','" & StudentDetailInfo(3)
+            ISql = ISql & SqlStr(StudentInfo(1)) & "','" & SqlStr(StudentInfo(2)) & "','" & SqlStr(MyForm) & "','" & SqlStr(StudentDetailInfo(1)) & "','" & SqlStr(StudentDetailInfo(2)) & "','" & StudentDetailInfo(3)
 
-            ISql = ISql & "','" & SqlStr(TeacherSaveInfo(6)) & "','" & SqlStr(TeacherSaveInfo(7)) & "','" & SqlStr(TeacherSaveInfo(8)) & "','" & SqlStr(TeacherSaveInfo(9))
+            ISql = ISql & "','" & SqlStr(StudentInfo(6)) & "','" & SqlStr(StudentInfo(7)) & "','" & SqlStr(StudentInfo(8)) & "','" & SqlStr(StudentInfo(9))
             ISql = ISql & "','" & StudentDetailInfo(4) & "','" & StudentDetailInfo(5) & "','" & StudentDetailInfo(6) & "','" & StudentDetailInfo(7) & "','" & StudentDetailInfo(8) & "','" & StudentDetailInfo(9) & "','" & StudentDetailInfo(10)
 
             ISql = ISql & "','" & StudentDetailInfo(11) & "','" & StudentDetailInfo(12) & "','" & StudentDetailInfo(13) & "','" & StudentDetailInfo(14) & "','" & StudentDetailInfo(15) & "','" & StudentDetailInfo(16) & "','" & StudentDetailInfo(17) & "')"
 
             SF = XCSqlOpr(ISql)
             If SF = 0 Then
-                ShowStr = "系统提示 增加" & TeacherSaveInfo(3) & "成功"
+                ShowStr = "系统提示 增加" & StudentInfo(3) & "成功"
             Else
-                ShowStr = "系统提示 增加" & TeacherSaveInfo(3) & "失败"
+                ShowStr = "系统提示 增加" & StudentInfo(3) & "失败"
                 Response.Write(Server.HtmlEncode(ISql))
                 Response.End()
             End If
