@@ -219,9 +219,9 @@ Public Class StudentMInfo
         MSgbox = ""
         Dim S As Integer = 0
         Dim IY As Integer = 0
-        Dim MyForm As String
+        Dim StudentID As String
         Dim SF As Single
-        MyForm = StudentInfo(3)
+        StudentID = StudentInfo(3)
         Dim TID As String
         TID = TxtAddNum.ToolTip.ToString
         TName = "SkyStudent"
@@ -267,7 +267,7 @@ Public Class StudentMInfo
             ISql = "Insert Into " & TName & "(SkyDepart,SkyClass,UserID,UserPwd,UserName,UserInd"
             ISql = ISql & ",UserXZ,UserCS,UserMz,UserIn,UserSex,"
             ISql = ISql & "UserAge,UserTel,UserEMail,WorkDw,WorkZw,WorkAddr,WorkTel,FamilyAddr,FamilyTel,UserZZmm,UserPic,WorkPost,SkyIP) Values('"
-            ISql = ISql & SqlStr(StudentInfo(1)) & "','" & SqlStr(StudentInfo(2)) & "','" & SqlStr(MyForm) & "','" & SqlStr(StudentDetailInfo(1)) & "','" & SqlStr(StudentDetailInfo(2)) & "','" & StudentDetailInfo(3)
+            ISql = ISql & SqlStr(StudentInfo(1)) & "','" & SqlStr(StudentInfo(2)) & "','" & SqlStr(StudentID) & "','" & SqlStr(StudentDetailInfo(1)) & "','" & SqlStr(StudentDetailInfo(2)) & "','" & StudentDetailInfo(3)
 
             ISql = ISql & "','" & SqlStr(StudentInfo(6)) & "','" & SqlStr(StudentInfo(7)) & "','" & SqlStr(StudentInfo(8)) & "','" & SqlStr(StudentInfo(9))
             ISql = ISql & "','" & StudentDetailInfo(4) & "','" & StudentDetailInfo(5) & "','" & StudentDetailInfo(6) & "','" & StudentDetailInfo(7) & "','" & StudentDetailInfo(8) & "','" & StudentDetailInfo(9) & "','" & StudentDetailInfo(10)
