@@ -139,10 +139,10 @@ Public Class TeacherInfoM
     End Sub
     '院系
     Private Sub DrpSearch_SelectedIndexChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles DrpSearch.SelectedIndexChanged
-        Dim ZName, DepartName As String
-        DepartName = DrpSearch.Items(DrpSearch.SelectedIndex).Value.Trim
-        If DepartName <> "0" Then
-            TxtAddNum.Text = DepartName
+        Dim ZName, DepartID As String
+        DepartID = DrpSearch.Items(DrpSearch.SelectedIndex).Value.Trim
+        If DepartID <> "0" Then
+            TxtAddNum.Text = DepartID
         End If
     End Sub
     '保存教师信息
