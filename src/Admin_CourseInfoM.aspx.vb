@@ -80,16 +80,11 @@ Public Class Admin_CourseInfoM
             Dim Drp As New DropDownList
             vDid = XcIsDBNull(Dt.Rows(0).Item("SkyTerm"))
             Drp = DropTerm : Drp.ClearSelection()
-            Dim i2 As Integer
-            Dim i3 As Integer
-            Dim i4 As Integer
-            Dim i5 As Integer
-            Dim i6 As Integer
-            Dim i7 As Integer
+            Dim i As Integer
 
-            For i7 = 0 To Drp.Items.Count - 1
-                If Drp.Items(i7).Value = vDid Then
-                    Drp.Items(i7).Selected = True : Exit For
+            For i = 0 To Drp.Items.Count - 1
+                If Drp.Items(i).Value = vDid Then
+                    Drp.Items(i).Selected = True : Exit For
                 End If
             Next
 
@@ -98,9 +93,9 @@ Public Class Admin_CourseInfoM
             Did = vDid
 
             Drp = DrpYx : Drp.ClearSelection()
-            For i5 = 0 To Drp.Items.Count - 1
-                If Drp.Items(i5).Value = vDid Then
-                    Drp.Items(i5).Selected = True : Exit For
+            For i = 0 To Drp.Items.Count - 1
+                If Drp.Items(i).Value = vDid Then
+                    Drp.Items(i).Selected = True : Exit For
                 End If
             Next
             Drp.Enabled = False
@@ -109,9 +104,9 @@ Public Class Admin_CourseInfoM
 
             Drp = DropTeacher : Drp.ClearSelection()
             If Drp.Items.FindByValue(vDid) Is Nothing Then Drp.Items.Add(New ListItem(XcIsDBNull(Dt.Rows(0).Item("UserName")), vDid))
-            For i4 = 0 To Drp.Items.Count - 1
-                If Drp.Items(i4).Value = vDid Then
-                    Drp.Items(i4).Selected = True : Exit For
+            For i = 0 To Drp.Items.Count - 1
+                If Drp.Items(i).Value = vDid Then
+                    Drp.Items(i).Selected = True : Exit For
                 End If
             Next
             ' A disabled list posts no change, so DropTeacher_SelectedIndexChanged, which also
@@ -121,25 +116,25 @@ Public Class Admin_CourseInfoM
             vDid = XcIsDBNull(Dt.Rows(0).Item("SkyClass"))
 
             Drp = DrpBj : Drp.ClearSelection()
-            For i2 = 0 To Drp.Items.Count - 1
-                If Drp.Items(i2).Value = vDid Then
-                    Drp.Items(i2).Selected = True : Exit For
+            For i = 0 To Drp.Items.Count - 1
+                If Drp.Items(i).Value = vDid Then
+                    Drp.Items(i).Selected = True : Exit For
                 End If
             Next
 
             vDid = XcIsDBNull(Dt.Rows(0).Item("SkyCHow"))
             Drp = DrpHow : Drp.ClearSelection()
-            For i6 = 0 To Drp.Items.Count - 1
-                If Drp.Items(i6).Value = vDid Then
-                    Drp.Items(i6).Selected = True : Exit For
+            For i = 0 To Drp.Items.Count - 1
+                If Drp.Items(i).Value = vDid Then
+                    Drp.Items(i).Selected = True : Exit For
                 End If
             Next
 
             vDid = XcIsDBNull(Dt.Rows(0).Item("SkyRoom"))
             Drp = DrpRoom : Drp.ClearSelection()
-            For i3 = 0 To Drp.Items.Count - 1
-                If Drp.Items(i3).Value = vDid Then
-                    Drp.Items(i3).Selected = True : Exit For
+            For i = 0 To Drp.Items.Count - 1
+                If Drp.Items(i).Value = vDid Then
+                    Drp.Items(i).Selected = True : Exit For
                 End If
             Next
 
@@ -501,16 +496,16 @@ Public Class Admin_CourseInfoM
         If How > g Then
             LiteralScript.Text = ShowMessage("对不起,您选择的节数,超过了本次可以开设的课时数目!\n本次目前只能在开 " & g.ToString & "课时课程!")
         Else
-            Dim intme(How) As Integer, strng As String
+            Dim Picked(How) As Integer, Slot As String
             For j = 0 To ChkMain.Items.Count - 1
                 ' Existing selections are cleared so only the random pick remains selected.
                 ChkMain.Items(j).Selected = False
             Next
-            intme = GetNum(How, g)
+            Picked = GetNum(How, g)
             For i = 1 To How
-                strng = CodeBj(intme(i)).ToString
+                Slot = CodeBj(Picked(i)).ToString
                 For j = 0 To ChkMain.Items.Count - 1
-                    If ChkMain.Items(j).Value = strng Then
+                    If ChkMain.Items(j).Value = Slot Then
                         ChkMain.Items(j).Selected = True
                         Exit For
                     End If
@@ -520,31 +515,31 @@ Public Class Admin_CourseInfoM
     End Sub
     ''' <summary>
     ''' Returns positions 1 to How (index 0 unused) holding distinct values from 1 to S. A repeat
-    ''' decrements I0 so that position is drawn again. The loop ends only because callers keep How
+    ''' decrements i so that position is drawn again. The loop ends only because callers keep How
     ''' at most S. With How 3 and S 10 the result could be 7, 2, 9.
     ''' </summary>
     Private Function GetNum(ByVal How As Integer, ByVal S As String) As Integer()
-        Dim I(How) As Integer, I0 As Integer, i1 As Integer
-        For I0 = 1 To How
+        Dim Nums(How) As Integer, i As Integer, j As Integer
+        For i = 1 To How
             Randomize()
-            Dim F1 As Integer, bool As Boolean
-            ' Rnd is at least 0 and below 1, so F1 runs from 1 to S.
-            F1 = Int(Rnd() * CDbl(S) + 1)
-            bool = False
-            If F1 = 0 Then
-                bool = True
+            Dim Num As Integer, Redraw As Boolean
+            ' Rnd is at least 0 and below 1, so Num runs from 1 to S.
+            Num = Int(Rnd() * CDbl(S) + 1)
+            Redraw = False
+            If Num = 0 Then
+                Redraw = True
             Else
-                For i1 = 1 To I0
-                    If I(i1) = F1 Then bool = True : Exit For
+                For j = 1 To i
+                    If Nums(j) = Num Then Redraw = True : Exit For
                 Next
             End If
-            If bool = True Then
-                I0 = I0 - 1
+            If Redraw = True Then
+                i = i - 1
             Else
-                I(I0) = F1
+                Nums(i) = Num
             End If
         Next
-        Return I
+        Return Nums
     End Function
 
     Private Sub BtnOk_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles BtnOk.Click
@@ -572,22 +567,22 @@ Public Class Admin_CourseInfoM
             LiteralScript.Text = ShowMessage("请开课的节数和课时数量不符\n或者您选择了已经开课的课时了!") : Exit Sub
         End If
         '========================== 
-        Dim RaerCourse(20) As String
-        RaerCourse(1) = TxtAddNum.Text.ToString
+        Dim CourseInfo(20) As String
+        CourseInfo(1) = TxtAddNum.Text.ToString
         ' This is the row ID set at load, not the course code in TxtAddNum.Text.
         Dim vCID As String = TxtAddNum.ToolTip.ToLower
-        RaerCourse(2) = TxtCName.Text.ToString
-        RaerCourse(3) = TxtNote.Text.ToString
-        RaerCourse(4) = DropTeacher.Items(DropTeacher.SelectedIndex).Value.ToString
-        RaerCourse(5) = DropTeacher.Items(DropTeacher.SelectedIndex).Text.ToString
-        RaerCourse(6) = DropTerm.Items(DropTerm.SelectedIndex).Value.ToString
+        CourseInfo(2) = TxtCName.Text.ToString
+        CourseInfo(3) = TxtNote.Text.ToString
+        CourseInfo(4) = DropTeacher.Items(DropTeacher.SelectedIndex).Value.ToString
+        CourseInfo(5) = DropTeacher.Items(DropTeacher.SelectedIndex).Text.ToString
+        CourseInfo(6) = DropTerm.Items(DropTerm.SelectedIndex).Value.ToString
 
-        RaerCourse(7) = DrpSearch.Items(DrpSearch.SelectedIndex).Value.ToString
-        RaerCourse(8) = DrpBj.Items(DrpBj.SelectedIndex).Value.ToString
-        RaerCourse(9) = DrpRoom.Items(DrpRoom.SelectedIndex).Value.ToString
+        CourseInfo(7) = DrpSearch.Items(DrpSearch.SelectedIndex).Value.ToString
+        CourseInfo(8) = DrpBj.Items(DrpBj.SelectedIndex).Value.ToString
+        CourseInfo(9) = DrpRoom.Items(DrpRoom.SelectedIndex).Value.ToString
         '===========================
-        RaerCourse(10) = DrpHow.Items(DrpHow.SelectedIndex).Value
-        Dim VTime(CInt(RaerCourse(10))) As String
+        CourseInfo(10) = DrpHow.Items(DrpHow.SelectedIndex).Value
+        Dim VTime(CInt(CourseInfo(10))) As String
 
         Dim TimeStr, SQL, TName As String
         D = 0
@@ -599,14 +594,14 @@ Public Class Admin_CourseInfoM
                 ' Each SkyCT entry is slot, course code, name, teacher name and room joined by
                 ' SkyCourseX, and entries are joined by SkyCourseD. InitCourseTable parses this
                 ' layout.
-                SQL = VTime(D) & SkyCourseX.ToString & RaerCourse(1) & SkyCourseX.ToString & RaerCourse(2)
-                TName = SQL & SkyCourseX.ToString & RaerCourse(5) & SkyCourseX.ToString & RaerCourse(9)
+                SQL = VTime(D) & SkyCourseX.ToString & CourseInfo(1) & SkyCourseX.ToString & CourseInfo(2)
+                TName = SQL & SkyCourseX.ToString & CourseInfo(5) & SkyCourseX.ToString & CourseInfo(9)
                 TimeStr = TimeStr & TName & SkyCourseD.ToString
             End If
         Next
         TimeStr = TimeStr.Trim(SkyCourseD.ToString)
         '更新
-        TName = "SkyCourse" : SQL = "Update " & TName : TimeStr = SQL & " Set SkyCName='" & SqlStr(RaerCourse(2)) & "',SkyCNote='" & SqlStr(RaerCourse(3)) & "',SkyRoom='" & SqlStr(RaerCourse(9)) & "',SkyDid='" & SqlStr(RaerCourse(7)) & "',SkyClass='" & SqlStr(RaerCourse(8)) & "',SkyCHow='" & SqlStr(RaerCourse(10)) & "',SkyCT='" & SqlStr(TimeStr) & "',SkyTerm='" & SqlStr(RaerCourse(6)) & "' Where ID=" & Val(vCID).ToString
+        TName = "SkyCourse" : SQL = "Update " & TName : TimeStr = SQL & " Set SkyCName='" & SqlStr(CourseInfo(2)) & "',SkyCNote='" & SqlStr(CourseInfo(3)) & "',SkyRoom='" & SqlStr(CourseInfo(9)) & "',SkyDid='" & SqlStr(CourseInfo(7)) & "',SkyClass='" & SqlStr(CourseInfo(8)) & "',SkyCHow='" & SqlStr(CourseInfo(10)) & "',SkyCT='" & SqlStr(TimeStr) & "',SkyTerm='" & SqlStr(CourseInfo(6)) & "' Where ID=" & Val(vCID).ToString
         I = XCSqlOpr(TimeStr)
         ' A return of 0 from XCSqlOpr is treated as success.
         If I = 0 Then
