@@ -586,7 +586,7 @@ Public Class Admin_CourseInfoM
 
         Dim TimeStr, SQL, TName As String
         D = 0
-        SQL = "" : TimeStr = ""
+        TimeStr = ""
         For I = 0 To ChkMain.Items.Count - 1
             If ChkMain.Items(I).Selected = True And ChkMain.Items(I).Value <> "0" Then
                 D = D + 1
@@ -594,15 +594,14 @@ Public Class Admin_CourseInfoM
                 ' Each SkyCT entry is slot, course code, name, teacher name and room joined by
                 ' SkyCourseX, and entries are joined by SkyCourseD. InitCourseTable parses this
                 ' layout.
-                SQL = VTime(D) & SkyCourseX.ToString & CourseInfo(1) & SkyCourseX.ToString & CourseInfo(2)
-                TName = SQL & SkyCourseX.ToString & CourseInfo(5) & SkyCourseX.ToString & CourseInfo(9)
-                TimeStr = TimeStr & TName & SkyCourseD.ToString
+                TimeStr = TimeStr & VTime(D) & SkyCourseX.ToString & CourseInfo(1) & SkyCourseX.ToString & CourseInfo(2)
+                TimeStr = TimeStr & SkyCourseX.ToString & CourseInfo(5) & SkyCourseX.ToString & CourseInfo(9) & SkyCourseD.ToString
             End If
         Next
         TimeStr = TimeStr.Trim(SkyCourseD.ToString)
         '更新
-        TName = "SkyCourse" : SQL = "Update " & TName : TimeStr = SQL & " Set SkyCName='" & SqlStr(CourseInfo(2)) & "',SkyCNote='" & SqlStr(CourseInfo(3)) & "',SkyRoom='" & SqlStr(CourseInfo(9)) & "',SkyDid='" & SqlStr(CourseInfo(7)) & "',SkyClass='" & SqlStr(CourseInfo(8)) & "',SkyCHow='" & SqlStr(CourseInfo(10)) & "',SkyCT='" & SqlStr(TimeStr) & "',SkyTerm='" & SqlStr(CourseInfo(6)) & "' Where ID=" & Val(vCID).ToString
-        I = XCSqlOpr(TimeStr)
+        TName = "SkyCourse" : SQL = "Update " & TName & " Set SkyCName='" & SqlStr(CourseInfo(2)) & "',SkyCNote='" & SqlStr(CourseInfo(3)) & "',SkyRoom='" & SqlStr(CourseInfo(9)) & "',SkyDid='" & SqlStr(CourseInfo(7)) & "',SkyClass='" & SqlStr(CourseInfo(8)) & "',SkyCHow='" & SqlStr(CourseInfo(10)) & "',SkyCT='" & SqlStr(TimeStr) & "',SkyTerm='" & SqlStr(CourseInfo(6)) & "' Where ID=" & Val(vCID).ToString
+        I = XCSqlOpr(SQL)
         ' A return of 0 from XCSqlOpr is treated as success.
         If I = 0 Then
             UserOprLog("修改课程成功", "ID=" & vCID.ToString)
