@@ -348,7 +348,7 @@ Public Class Admin_CourseInfoM
     ''' day 3, period 5. SkyCT entries use the same codes.
     ''' </summary>
     Private Sub InitWeek()
-        '步骤一清空
+        '清空
         ChkMain.Items.Clear()
         Dim i, j As Integer
         For i = 1 To 7
