@@ -280,17 +280,17 @@ Public Class Admin_CourseInfo
         Tsql = "Select * From " & TempName & " Where UserID='" & Replace(ArrT(1), "'", "''") & _
         "' Or SkyClass='" & Replace(ArrT(2), "'", "''") & "' order by ID Desc"
         '检索教师所有的课程
-        Dim MyDatset As New DataSet
+        Dim MyDataset As New DataSet
         Dim DRow() As DataRow
         Dim 分解1(), 分解3() As String
         Dim i, J, K As Integer
         Dim 分解2(), 分解4() As String
-        MyDatset = CreateDataSet(Tsql, TempName)
-        If MyDatset.Tables(TempName).Rows.Count = 0 Then '无信息,直接退出
+        MyDataset = CreateDataSet(Tsql, TempName)
+        If MyDataset.Tables(TempName).Rows.Count = 0 Then '无信息,直接退出
             Exit Sub
         End If
         'ArrT(3)是老师的字符串,ArrT(4)是班级的时间表方案
-        DRow = MyDatset.Tables(TempName).Select("UserID='" & Replace(ArrT(1), "'", "''") & "'") '第一个日期号是教师
+        DRow = MyDataset.Tables(TempName).Select("UserID='" & Replace(ArrT(1), "'", "''") & "'") '第一个日期号是教师
         If DRow.Length = 0 Then GoTo Judge2
 
         For i = 0 To UBound(DRow)
@@ -302,7 +302,7 @@ Public Class Admin_CourseInfo
         ArrT(1) = ArrT(3)
 
 Judge2:
-        DRow = MyDatset.Tables(TempName).Select("SkyClass='" & Replace(ArrT(2), "'", "''") & "'")
+        DRow = MyDataset.Tables(TempName).Select("SkyClass='" & Replace(ArrT(2), "'", "''") & "'")
         If DRow.Length = 0 Then GoTo Judge3
         For i = 0 To UBound(DRow)
             If CStr(DRow(i)("SkyCT")) <> "0" Then
@@ -447,10 +447,10 @@ Judge3:
             LiteralScript.Text = ShowMessage("请选择开课的节数") : Exit Sub
         End If
         Dim i As Integer = 0
-        Dim Tstr As Integer
-        For Tstr = 0 To ChkMain.Items.Count - 1
-            If ChkMain.Items(Tstr).Selected = True Then
-                If Not ChkMain.Items(Tstr).Value = "0" Then
+        Dim j As Integer
+        For j = 0 To ChkMain.Items.Count - 1
+            If ChkMain.Items(j).Selected = True Then
+                If Not ChkMain.Items(j).Value = "0" Then
                     i = i + 1
                 End If
             End If
@@ -478,11 +478,11 @@ Judge3:
         Dim STR, STR2 As String
         STR = ""
         STR2 = ""
-        For Tstr = 0 To ChkMain.Items.Count - 1
-            If ChkMain.Items(Tstr).Selected = True And Not ChkMain.Items(Tstr).Value = "0" Then
+        For j = 0 To ChkMain.Items.Count - 1
+            If ChkMain.Items(j).Selected = True And Not ChkMain.Items(j).Value = "0" Then
                 '被选择
                 i = i + 1
-                SkyT(i) = ChkMain.Items(Tstr).Value
+                SkyT(i) = ChkMain.Items(j).Value
                 STR = SkyT(i) & SkyCourseX & ArrSql(1) & SkyCourseX & ArrSql(2)
                 STR = STR & SkyCourseX & ArrSql(5) & SkyCourseX & ArrSql(9)
                 STR2 = STR2 & STR & SkyCourseD
