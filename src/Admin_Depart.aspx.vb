@@ -74,14 +74,14 @@ Public Class Admin_Depart
     End Sub
 
     Private Sub DataArtList_ItemCommand(ByVal source As Object, ByVal e As System.Web.UI.WebControls.DataGridCommandEventArgs) Handles DataArtList.ItemCommand
-        Dim ModifyID As String = CType(e.Item.Cells(0), TableCell).Text.ToString()
+        Dim ModifyID As String = e.Item.Cells(0).Text.ToString()
         If e.CommandName.ToLower = "modify" Then
             Me.Btn2.Enabled = True
-            TxtTerm2.Text = CType(e.Item.Cells(3), TableCell).Text.ToString.Trim
-            TxtShowID2.Text = CType(e.Item.Cells(4), TableCell).Text.ToString.Trim
-            TxtDID2.Text = CType(e.Item.Cells(2), TableCell).Text.ToString.Trim
+            TxtTerm2.Text = e.Item.Cells(3).Text.ToString.Trim
+            TxtShowID2.Text = e.Item.Cells(4).Text.ToString.Trim
+            TxtDID2.Text = e.Item.Cells(2).Text.ToString.Trim
 
-            CType(Me.TxtTerm2, WebControl).ToolTip = ModifyID
+            Me.TxtTerm2.ToolTip = ModifyID
             LiteralScript.Text = ""
         End If
     End Sub
@@ -91,8 +91,7 @@ Public Class Admin_Depart
         Dim MyJstrA As String
         If (e.Item.ItemType = ListItemType.Item) Or (e.Item.ItemType = ListItemType.EditItem) Or (e.Item.ItemType = ListItemType.AlternatingItem) Then
             MyJstrA = "您确实要修改院系设置吗？"
-            Dim Objt As Object = CType(e.Item.Cells(6), TableCell).Controls(0)
-            link = CType(Objt, LinkButton)
+            link = CType(e.Item.Cells(6).Controls(0), LinkButton)
             link.Attributes.Add("onclick", "return confirm('" & MyJstrA & "');")
         End If
     End Sub
@@ -106,7 +105,7 @@ Public Class Admin_Depart
         For Each item In Me.DataArtList.Items
             chkSelect = item.FindControl("ChkSelect")
             If chkSelect.Checked Then
-                SkyCourseRef = CType(chkSelect, WebControl).ToolTip.ToString
+                SkyCourseRef = chkSelect.ToolTip.ToString
                 SkyHideCourse &= SkyCourseRef & "*"
             End If
         Next
@@ -158,7 +157,7 @@ Public Class Admin_Depart
         MyArrInput(1) = Me.TxtTerm2.Text.ToString.Trim
         MyArrInput(2) = Me.TxtShowID2.Text.ToString.Trim
         MyArrInput(3) = Me.TxtDID2.Text.ToString.Trim(" ")
-        MyArrInput(0) = SqlNumText(CType(Me.TxtTerm2, WebControl).ToolTip.ToString.Trim, NumberStyles.Integer)
+        MyArrInput(0) = SqlNumText(Me.TxtTerm2.ToolTip.ToString.Trim, NumberStyles.Integer)
         MyArrInput(2) = SqlNumText(MyArrInput(2), NumberStyles.Float)
         Dim SkySendData As String = "Update " & SkyTbname & " Set SkyDepart='" & MyArrInput(1).Replace("'", "''") &
             "',ShowID=" & MyArrInput(2) & ",SkyDID='" & MyArrInput(3).Replace("'", "''") & "'"
@@ -169,7 +168,7 @@ Public Class Admin_Depart
             LiteralScript.Text = ShowMessage(SkyLog)
             Me.Btn2.Enabled = False
             TxtTerm2.Text = ""
-            CType(Me.TxtTerm2, WebControl).ToolTip = ""
+            Me.TxtTerm2.ToolTip = ""
             TxtShowID2.Text = ""
         Else
             SkyLog = "修改院系信息失败！"
