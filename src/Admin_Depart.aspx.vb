@@ -101,7 +101,7 @@ Public Class Admin_Depart
         Dim SkyHideCourse As String
         Dim item As DataGridItem
         Dim SkyCourseRef As String
-        Dim SkySendData, SkySendDataBack As String
+        Dim SkySendData As String
         For Each item In Me.DataArtList.Items
             chkSelect = item.FindControl("ChkSelect")
             If chkSelect.Checked Then
@@ -117,7 +117,6 @@ Public Class Admin_Depart
             SkySendData &= " ID=" & SqlNumText(MyarrStrAry(i).ToString, NumberStyles.Integer) & " or"
         Next
         SkySendData = SkySendData.Substring(0, SkySendData.Length - 3)
-        SkySendDataBack = SkySendData
         Dim XcCn As Integer = XCSqlOpr(SkySendData)
         If XcCn = 0 Then
             SkyLog = "删除院系信息成功!"
@@ -126,7 +125,7 @@ Public Class Admin_Depart
             SkyLog = "删除院系信息失败！"
             LiteralScript.Text = ShowMessage(SkyLog)
         End If
-        UserOprLog(SkyLog, "str=" & SkySendDataBack.ToString) '日志记录
+        UserOprLog(SkyLog, "str=" & SkySendData.ToString) '日志记录
     End Sub
 
     Private Sub Btn1_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles Btn1.Click
