@@ -43,7 +43,7 @@ Public Class Admin_KillApplication
         Dim test As String
         Dim str As String
         Dim process As Diagnostics.Process
-        Dim name, name1 As Integer
+        Dim nameStart, nameEnd As Integer
         For Each process In Diagnostics.Process.GetProcesses()
             Try
                 str = process.ToString()
@@ -51,9 +51,9 @@ Public Class Admin_KillApplication
                 process.Dispose()
                 Continue For '列举后已经退出的进程(Mono下ToString读其名称时出错)
             End Try
-            name = str.IndexOf("(") + 1
-            name1 = str.IndexOf(")")
-            str = str.Substring(name, name1 - name)
+            nameStart = str.IndexOf("(") + 1
+            nameEnd = str.IndexOf(")")
+            str = str.Substring(nameStart, nameEnd - nameStart)
             al.Add(str)
             process.Dispose()
 
