@@ -24,11 +24,11 @@ Public Class StudentKB
 
         If Page.IsPostBack = False Then
             JwcLogin()
-            GOO()
+            ShowKB()
         End If
     End Sub
 
-    Private Sub GOO()
+    Private Sub ShowKB()
         Dim TsName As String
         Dim TsNameInfo As String
         Dim TermIDInfo As String
