@@ -165,7 +165,7 @@ Public Class PjInfo
         RadArray = TmpStr2.Split("*")
 
         For i = 0 To UBound(RadArray)
-            RadID = "rad" & RadArray(i)
+            RadID = SkyInput & RadArray(i)
             ShowID = SkyReplaceBad(Request.Form(RadID))
             tmpStr = tmpStr & ShowID.ToString & "*"
             IDNo = IDNo + CInt(Val(ShowID)) '未选的题按0分

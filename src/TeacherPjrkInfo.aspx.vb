@@ -203,7 +203,7 @@ Public Class TeacherPjrkInfo
         Dim QueList() As String
         QueList = PjID.Trim("*"c).Split("*"c)
         For i As Integer = 0 To UBound(QueList)
-            rad1 = "rad" & QueList(i)
+            rad1 = SkyInput & QueList(i)
             RadioButtonListN = SkyReplaceBad(Request.Form(rad1))
             s += RadioButtonListN.ToString() + "*"
             TotalNum += CInt(Val(RadioButtonListN)) '未选的题按0分

@@ -112,7 +112,7 @@ Partial Public Class TeacherPjrkInfoT
         Dialdegree = UBound(StrArray)
         LengthNow = 0
         While LengthNow <= Dialdegree
-            RadN = "rad" & StrArray(LengthNow)
+            RadN = SkyInput & StrArray(LengthNow)
             QueryN = SkyReplaceBad(Request.Form(RadN))
             SkyAllClass = SkyAllClass & QueryN.ToString() & "*"
             SkySum = SkySum + CInt(Val(QueryN)) '未选的题按0分
