@@ -140,7 +140,7 @@ Partial Public Class ScoreAdmin_ScoreSort
         Else
             SortCount = CType(Session(SortField), Integer)
             SortCount = SortCount + 1
-            Session(SortField) = CType(SortCount, Integer)
+            Session(SortField) = SortCount
             If SortCount Mod 2 = 0 Then
                 SortOrder = " Desc"
             Else
