@@ -72,25 +72,25 @@ Partial Public Class ScoreAdmin_ScoreSort
         Dim cs As New TextBox
         Dim ArrInput(5) As String
         Dim m As Integer
-        Dim Sqlstr, Sql, MsgStr As String
+        Dim TableName, Sql, MsgStr As String
         Dim rowsNum As Integer
         Dim Item As DataGridItem
-        Dim NewsID As String
-        Sqlstr = "SkyScore"
+        Dim ScoreID As String
+        TableName = "SkyScore"
         For Each Item In DataArtList.Items
-            NewsID = Item.Cells(0).Text.ToString
+            ScoreID = Item.Cells(0).Text.ToString
             For m = 5 To 1 Step -1
                 cs = CType(Item.FindControl("Textbox" & m.ToString), TextBox)
                 ArrInput(m) = cs.Text.ToString
             Next
-            Sql = "Update " & Sqlstr & " Set "
+            Sql = "Update " & TableName & " Set "
             Sql = Sql & " ScorePs=" & ArrInput(5) & ""
             Sql = Sql & ",ScoreZy=" & ArrInput(4)
             Sql = Sql & ",ScoreQZ=" & ArrInput(3)
             Sql = Sql & ",ScoreQM=" & ArrInput(2)
             Sql = Sql & ",ScoreZH=" & ArrInput(1)
             Sql = Sql & ",SkyAuto=1"
-            Sql = Sql & " Where ID=" & NewsID.ToString
+            Sql = Sql & " Where ID=" & ScoreID.ToString
             If IsNumeric(ArrInput(1)) And IsNumeric(ArrInput(2)) And IsNumeric(ArrInput(3)) And IsNumeric(ArrInput(4)) And IsNumeric(ArrInput(5)) Then
                 rowsNum = XCSqlOpr(Sql)
             Else
@@ -120,13 +120,13 @@ Partial Public Class ScoreAdmin_ScoreSort
         End If
     End Sub
     Private Sub DataArtList_SortCommand(ByVal source As Object, ByVal e As System.Web.UI.WebControls.DataGridSortCommandEventArgs) Handles DataArtList.SortCommand
-        Dim Sqlstr As String = "SkyScore"
+        Dim TableName As String = "SkyScore"
         Dim SkyCourseID As String = SkyReplaceBad(Request.QueryString("a"))
-        Dim CommonSql As String = "Select * From " & Sqlstr & " Where SkyCID='" & SkyCourseID & "' Order By ID Asc"
+        Dim CommonSql As String = "Select * From " & TableName & " Where SkyCID='" & SkyCourseID & "' Order By ID Asc"
         Dim Common As New DataSet
-        Common = CreateDataSet(CommonSql, Sqlstr)
+        Common = CreateDataSet(CommonSql, TableName)
         '-----
-        Dim Dv As DataView = Common.Tables(Sqlstr).DefaultView
+        Dim Dv As DataView = Common.Tables(TableName).DefaultView
 
         Dim SortCount As Integer 'sort count 
         Dim SortField As String '排序字段
@@ -175,8 +175,8 @@ Partial Public Class ScoreAdmin_ScoreSort
         Dim SelectSql As String = "Select Count(*) From " & TableName & " Where SkyCID='" & SkyCID & "'"
         Dim SuccessNum As Integer = 0
         Dim ErrorNum As Integer = 0
-        Dim intsql As Integer = CInt(XCRetReGStep(SelectSql))
-        If intsql = 0 Then
+        Dim ScoreCount As Integer = CInt(XCRetReGStep(SelectSql))
+        If ScoreCount = 0 Then
             '需要初始化
             '搜索该班级的学生
             TableName = "SkyStudent"
@@ -191,8 +191,8 @@ Partial Public Class ScoreAdmin_ScoreSort
                     Dim insertstr As String = "Insert Into " & TableNameX
                     insertstr = insertstr & "(SkyCID,SkyCName,SkyTerm,SkyDid,SkyClass,UserID,UserName)"
                     insertstr = insertstr & " Values(?,?,?,?,?,?,?)"
-                    Dim Intsql1 As Integer = XCSqlOprParam(insertstr, A(1), A(2), A(8), A(9), A(10), Common.Tables(TableName).Rows(i).Item("UserID").ToString, Common.Tables(TableName).Rows(i).Item("UserName").ToString)
-                    If Intsql1 = 0 Then
+                    Dim InsertResult As Integer = XCSqlOprParam(insertstr, A(1), A(2), A(8), A(9), A(10), Common.Tables(TableName).Rows(i).Item("UserID").ToString, Common.Tables(TableName).Rows(i).Item("UserName").ToString)
+                    If InsertResult = 0 Then
                         SuccessNum = SuccessNum + 1
                     Else
                         ErrorNum = ErrorNum + 1
