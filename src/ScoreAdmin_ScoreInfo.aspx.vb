@@ -66,10 +66,10 @@ Public Class ScoreAdmin_ScoreInfo
         End If
         If Page.IsPostBack = False Then
             Dim SkyScore(10) As String
-            Dim Betlist As String
+            Dim CourseNum As String
             Dim SkyCID As String = SkyReplaceBad(Request.QueryString("ID"))
-            Betlist = SkyReplaceBad(Request.QueryString("a"))
-            LiteralNum.Text = Betlist
+            CourseNum = SkyReplaceBad(Request.QueryString("a"))
+            LiteralNum.Text = CourseNum
             SkyScore(0) = SkyCID.ToString
             SkyScore(1) = SkyReplaceBad(Request.QueryString("a"))
             SkyScore(2) = SkyReplaceBad(Request.QueryString("b"))
@@ -171,7 +171,7 @@ Public Class ScoreAdmin_ScoreInfo
     Private Sub BtnSave_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles BtnSave.Click
         Dim ZHScore(5), ID, Nums, Script, Tab, Str As String
         Dim i, j, b, NID As Integer
-        Dim SskyKey As New TextBox
+        Dim SkyText As New TextBox
         Dim ScoreValue As Double
         Dim ScoresValid As Boolean
         j = 0
@@ -182,8 +182,8 @@ Public Class ScoreAdmin_ScoreInfo
             '处理成绩
             ScoresValid = True
             For i = 5 To 1 Step -1
-                SskyKey = CType(Item.FindControl("Textbox" & i.ToString), TextBox)
-                ZHScore(i) = SskyKey.Text.ToString()
+                SkyText = CType(Item.FindControl("Textbox" & i.ToString), TextBox)
+                ZHScore(i) = SkyText.Text.ToString()
                 If Not Double.TryParse(ZHScore(i), System.Globalization.NumberStyles.Float, System.Globalization.CultureInfo.InvariantCulture, ScoreValue) Then ScoresValid = False
             Next
             Str = "Update " & Tab & " Set "
@@ -276,7 +276,7 @@ Public Class ScoreAdmin_ScoreInfo
     Private Sub Button4_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button4.Click
         Dim ZHScore, ID, Script As String
         Dim i, Num1, Num2, b As Integer
-        Dim SsdtQm, SkyScq, SkyZhq, SkyPsq As New TextBox
+        Dim SkyPs, SkyQz, SkyZy, SkyQm As New TextBox
         Dim SkyText2 As New TextBox
 
         Dim Bb(5) As Single
@@ -291,17 +291,17 @@ Public Class ScoreAdmin_ScoreInfo
 
         For Each Item As DataGridItem In DataArtList.Items
             ID = Item.Cells(0).Text.ToString
-            SsdtQm = CType(Item.FindControl("Textbox5"), TextBox)
-            SkyZhq = CType(Item.FindControl("Textbox4"), TextBox)
-            SkyScq = CType(Item.FindControl("Textbox3"), TextBox)
-            SkyPsq = CType(Item.FindControl("Textbox2"), TextBox)
+            SkyPs = CType(Item.FindControl("Textbox5"), TextBox)
+            SkyZy = CType(Item.FindControl("Textbox4"), TextBox)
+            SkyQz = CType(Item.FindControl("Textbox3"), TextBox)
+            SkyQm = CType(Item.FindControl("Textbox2"), TextBox)
 
             SkyText2 = CType(Item.FindControl("Textbox1"), TextBox)
 
-            Cc(1) = CSng(Val(SsdtQm.Text.ToString)) * Bb(1) / 100
-            Cc(2) = CSng(Val(SkyZhq.Text.ToString)) * Bb(2) / 100
-            Cc(3) = CSng(Val(SkyScq.Text.ToString)) * Bb(3) / 100
-            Cc(4) = CSng(Val(SkyPsq.Text.ToString)) * Bb(4) / 100
+            Cc(1) = CSng(Val(SkyPs.Text.ToString)) * Bb(1) / 100
+            Cc(2) = CSng(Val(SkyZy.Text.ToString)) * Bb(2) / 100
+            Cc(3) = CSng(Val(SkyQz.Text.ToString)) * Bb(3) / 100
+            Cc(4) = CSng(Val(SkyQm.Text.ToString)) * Bb(4) / 100
             Cc(5) = Cc(1) + Cc(2) + Cc(3) + Cc(4)
             SkyText2.Text = Cc(5).ToString
 
