@@ -41,14 +41,14 @@ Partial Class StudentScore
         Dim SkyFY As String
 
         Dim SkyString(4) As String
-        Dim MyNewsClass As String
-        MyNewsClass = "SkyCourse"
+        Dim TName As String
+        TName = "SkyCourse"
 
         SkyChkBox = GetUrlFile()
 
-        SkyString(1) = "Select Count(*) From " & MyNewsClass & " Where SkyClass='" & Session.Item(SkyClassID) & "'" '查询出记录数
-        SkyString(2) = "Select * From " & MyNewsClass & " Where SkyClass='" & Session.Item(SkyClassID) & "'" & "  Order by ID Desc"
-        SkyString(3) = MyNewsClass
+        SkyString(1) = "Select Count(*) From " & TName & " Where SkyClass='" & Session.Item(SkyClassID) & "'" '查询出记录数
+        SkyString(2) = "Select * From " & TName & " Where SkyClass='" & Session.Item(SkyClassID) & "'" & "  Order by ID Desc"
+        SkyString(3) = TName
         SkyString(4) = "id"
         SkyFY = DisPlayUrlPageCurrent()
 
@@ -85,13 +85,13 @@ Partial Class StudentScore
 
     Private Function InitScore(ByVal SkyCID As String) As String
         Dim SqlText As String
-        Dim MySkyTmpSql As String = "SkyScore"
+        Dim TName As String = "SkyScore"
         Dim TmpScore As String
 
-        SqlText = "Select ID,ScoreZH From " & MySkyTmpSql & " Where SkyCID='" & Replace(SkyCID, "'", "''") & "' And UserID='" & Session.Item(SkyUserID) & "'"
+        SqlText = "Select ID,ScoreZH From " & TName & " Where SkyCID='" & Replace(SkyCID, "'", "''") & "' And UserID='" & Session.Item(SkyUserID) & "'"
 
         Dim MyTmpDataTable As New DataTable
-        MyTmpDataTable = CreateDataTable(SqlText, MySkyTmpSql)
+        MyTmpDataTable = CreateDataTable(SqlText, TName)
 
         If MyTmpDataTable.Rows.Count <> 0 Then
             TmpScore = XcIsDBNull(MyTmpDataTable.Rows(0).Item("ScoreZH"))
