@@ -106,7 +106,7 @@ Public Class PjInfo
     End Sub
 
     Private Function ShowFpage()
-      Dim DisplayLimit As String
+      Dim CurrentPage As String
       Dim SqlStr(4) As String
       Dim TName As String
       Dim MyDts As DataSet
@@ -129,8 +129,8 @@ Public Class PjInfo
       SqlStr(3) = TName
       SqlStr(4) = "id"
 
-      DisplayLimit = DisPlayUrlPageCurrent()
-      DataGridPage(DataArtList, SqlStr, LiteralFY, CInt(DisplayLimit))
+      CurrentPage = DisPlayUrlPageCurrent()
+      DataGridPage(DataArtList, SqlStr, LiteralFY, CInt(CurrentPage))
     End Function
 
     Private Sub DataArtList_ItemDataBound(ByVal sender As Object, ByVal e As System.Web.UI.WebControls.DataGridItemEventArgs) Handles DataArtList.ItemDataBound
@@ -152,10 +152,10 @@ Public Class PjInfo
         Dim Ret As Integer
         Dim Sql As String
         Dim TName As String
-        Dim IDNo As Integer = 0
+        Dim TotalNum As Integer = 0
 
         Dim StarID As String = TextBoxN.Text.ToString()
-        Dim RadID As String, ShowID As String
+        Dim RadID As String, RadValue As String
         Dim RadArray() As String
         Dim i As Integer, ShowFen As String
         Dim TmpStr2 As String
@@ -166,11 +166,11 @@ Public Class PjInfo
 
         For i = 0 To UBound(RadArray)
             RadID = SkyInput & RadArray(i)
-            ShowID = SkyReplaceBad(Request.Form(RadID))
-            tmpStr = tmpStr & ShowID.ToString & "*"
-            IDNo = IDNo + CInt(Val(ShowID)) '未选的题按0分
+            RadValue = SkyReplaceBad(Request.Form(RadID))
+            tmpStr = tmpStr & RadValue.ToString & "*"
+            TotalNum = TotalNum + CInt(Val(RadValue)) '未选的题按0分
         Next
-        ShowFen = IDNo.ToString
+        ShowFen = TotalNum.ToString
 
         tmpStr = tmpStr.Trim("*")
         ''''''''''''''
@@ -187,9 +187,9 @@ Public Class PjInfo
         Array(10) = Session(SkyUserType)
 
         ''''''''''
-      IDNo = CreateDataTableParam("Select Count(*) From " & TName & " Where SkyCID=? And InUserID=? And InUserType=?", TName, Array(1), Array(7), Array(10)).Rows(0)(0) '已经评价过的不再插入
+      TotalNum = CreateDataTableParam("Select Count(*) From " & TName & " Where SkyCID=? And InUserID=? And InUserType=?", TName, Array(1), Array(7), Array(10)).Rows(0)(0) '已经评价过的不再插入
       ''''''''''
-      If IDNo = 0 Then
+      If TotalNum = 0 Then
             Sql = "Insert Into " & TName & "(SkyCID,SkyCName,UserID,UserName,"
             Sql = Sql & "SkyCorse,SkyCorseInt,InUserID,InUserName,SkyIP,InUserType)"
             Sql = Sql & " Values('" & Array(1) & "','" & Array(2) & "','"

@@ -136,18 +136,18 @@ Public Class TeacherPjrkInfo
         Literal6.Text = SkyReplaceBad(Request.QueryString("f"))
         Literal7.Text = SkyReplaceBad(Request.QueryString("g"))
         '=======================================================
-        Dim Sql3() As String
-        ReDim Sql3(10)
-        Sql3(1) = SkyReplaceBad(Request.QueryString("a"))
-        Sql3(2) = SkyReplaceBad(Request.QueryString("b"))
-        Sql3(7) = Session.Item(SkyUserID)
-        Sql3(10) = Session.Item(SkyUserType)
+        Dim InfoArray() As String
+        ReDim InfoArray(10)
+        InfoArray(1) = SkyReplaceBad(Request.QueryString("a"))
+        InfoArray(2) = SkyReplaceBad(Request.QueryString("b"))
+        InfoArray(7) = Session.Item(SkyUserID)
+        InfoArray(10) = Session.Item(SkyUserType)
         Dim PjID As String = SkyReplaceBad(Request.QueryString("ID"))
         TextBoxN.ToolTip = PjID
         TName = "SkyTeacherCorse"
-        sql = "Select Count(*) From " & TName & " Where SkyCID='" & Sql3(1) & "' And InUserID='" & Sql3(7) & "' And InUserType=" & Sql3(10)
+        sql = "Select Count(*) From " & TName & " Where SkyCID='" & InfoArray(1) & "' And InUserID='" & InfoArray(7) & "' And InUserType=" & InfoArray(10)
         Dim UnRowN As Integer = CInt(XCRetReGStep(sql))
-        If UnRowN <> 0 Then LiteralScript.Text = ShowMess("对不起，课程(" & Sql3(2) & ")您已经评价过了，不能在评价了！", "TeacherPjrk.aspx")
+        If UnRowN <> 0 Then LiteralScript.Text = ShowMess("对不起，课程(" & InfoArray(2) & ")您已经评价过了，不能在评价了！", "TeacherPjrk.aspx")
     End Sub
 #End Region
 #Region "///单页生成"
@@ -195,7 +195,7 @@ Public Class TeacherPjrkInfo
 #Region "/// BtnSave_Click 提交按钮"
     Private Sub BtnSave_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles BtnSave.Click
         '提交信息============
-        Dim Sql3() As String, NewPrice As String, UnRowN As Integer, sql As String, Sql1 As String, TName As String
+        Dim InfoArray() As String, TotalStr As String, UnRowN As Integer, sql As String, Sql1 As String, TName As String
         Dim s As String = ""
         Dim TotalNum As Integer = 0
         Dim PjID As String = TextBoxN.Text.ToString()
@@ -208,36 +208,36 @@ Public Class TeacherPjrkInfo
             s += RadioButtonListN.ToString() + "*"
             TotalNum += CInt(Val(RadioButtonListN)) '未选的题按0分
         Next
-        NewPrice = TotalNum.ToString
+        TotalStr = TotalNum.ToString
         s = s.Trim("*"c)
         '================================
         TName = "SkyTeacherCorse"
-        ReDim Sql3(10)
-        Sql3(1) = Literal1.Text.ToString '课程编号
-        Sql3(2) = Literal2.Text.ToString '课程名称
-        Sql3(3) = Literal3.Text.ToString '教师ID
-        Sql3(4) = Literal8.Text.ToString '教师姓名
-        Sql3(5) = s '评分
-        Sql3(6) = NewPrice
-        Sql3(7) = Session.Item(SkyUserID)
-        Sql3(8) = Session.Item(SkyUserName)
-        Sql3(9) = SkyReplaceBad(Request.UserHostAddress.ToString)
-        Sql3(10) = Session.Item(SkyUserType)
-        UnRowN = CreateDataTableParam("Select Count(*) From " & TName & " Where SkyCID=? And InUserID=? And InUserType=?", TName, Sql3(1), Sql3(7), Sql3(10)).Rows(0)(0) '已经评价过的不再插入
+        ReDim InfoArray(10)
+        InfoArray(1) = Literal1.Text.ToString '课程编号
+        InfoArray(2) = Literal2.Text.ToString '课程名称
+        InfoArray(3) = Literal3.Text.ToString '教师ID
+        InfoArray(4) = Literal8.Text.ToString '教师姓名
+        InfoArray(5) = s '评分
+        InfoArray(6) = TotalStr
+        InfoArray(7) = Session.Item(SkyUserID)
+        InfoArray(8) = Session.Item(SkyUserName)
+        InfoArray(9) = SkyReplaceBad(Request.UserHostAddress.ToString)
+        InfoArray(10) = Session.Item(SkyUserType)
+        UnRowN = CreateDataTableParam("Select Count(*) From " & TName & " Where SkyCID=? And InUserID=? And InUserType=?", TName, InfoArray(1), InfoArray(7), InfoArray(10)).Rows(0)(0) '已经评价过的不再插入
         If UnRowN = 0 Then
             Sql1 = "Insert Into " & TName & "(SkyCID,SkyCName,UserID,UserName,"
             Sql1 = Sql1 & "SkyCorse,SkyCorseInt,InUserID,InUserName,SkyIP,InUserType)"
-            sql = Sql1 & " Values('" & Sql3(1) & "','" & Sql3(2) & "','" & Sql3(3) & "','" & Sql3(4) & "','" & Sql3(5) & "','" & Sql3(6) & "','" & Sql3(7) & "','" & Sql3(8) & "','" & Sql3(9) & "','" & Sql3(10) & "')"
+            sql = Sql1 & " Values('" & InfoArray(1) & "','" & InfoArray(2) & "','" & InfoArray(3) & "','" & InfoArray(4) & "','" & InfoArray(5) & "','" & InfoArray(6) & "','" & InfoArray(7) & "','" & InfoArray(8) & "','" & InfoArray(9) & "','" & InfoArray(10) & "')"
             UnRowN = XCSqlOpr(sql)
             If UnRowN = 0 Then
                 SkyLog = "评价信息成功输入到数据库，感谢您的评价！"
                 LiteralScript.Text = ShowMess(SkyLog, "TeacherPjrk.aspx")
-                UserOprLog("评价[" & Sql3(3) & "]", SkyLog)
+                UserOprLog("评价[" & InfoArray(3) & "]", SkyLog)
             Else
                 LiteralScript.Text = ShowMessage("评价信息输入失败！")
             End If
         Else
-            LiteralScript.Text = ShowMessage("对不起，课程(" & Sql3(2) & ")您已经评价过了，不能在评价了！")
+            LiteralScript.Text = ShowMessage("对不起，课程(" & InfoArray(2) & ")您已经评价过了，不能在评价了！")
         End If
     End Sub
 #End Region

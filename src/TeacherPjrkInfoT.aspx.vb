@@ -64,7 +64,7 @@ Partial Public Class TeacherPjrkInfoT
     Private Function ShowFpage()
         Dim MyQueryDs As DataSet
         Dim mCountNow As Integer
-        Dim FpageUrl As String
+        Dim CurrentPage As String
         Dim PageInfo(4) As String
         Dim TName As String = "SkyContent"
         PageInfo(1) = "Select Count(*) From " & TName & " Where SkyType=2"
@@ -78,8 +78,8 @@ Partial Public Class TeacherPjrkInfoT
         TextBoxN.Text = tmpkey
         PageInfo(3) = TName
         PageInfo(4) = "id"
-        FpageUrl = DisPlayUrlPageCurrent()
-        DataGridPage(DataArtList, PageInfo, LiteralFY, CInt(FpageUrl))
+        CurrentPage = DisPlayUrlPageCurrent()
+        DataGridPage(DataArtList, PageInfo, LiteralFY, CInt(CurrentPage))
     End Function
 
     Private Sub DataArtList_ItemDataBound(ByVal sender As Object, ByVal e As System.Web.UI.WebControls.DataGridItemEventArgs)
@@ -95,7 +95,7 @@ Partial Public Class TeacherPjrkInfoT
     End Sub
 
     Private Sub BtnSave_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles BtnSave.Click
-        Dim SkyAllClass As String = ""
+        Dim SkyAllScore As String = ""
         Dim JustOpenInfo(10) As String
         Dim mark As Integer
         Dim SkySum As Integer = 0
@@ -104,28 +104,28 @@ Partial Public Class TeacherPjrkInfoT
         Dim RadN As String
         Dim QueryN, SkyChangYong, AllQueryN, TName, SQL As String
         Dim StrArray() As String
-        Dim Dialdegree As Integer
+        Dim LastIndex As Integer
         SkyChangYong = TextBoxN.Text.ToString()
         AllQueryN = SkyChangYong.Trim("*")
         StrArray = AllQueryN.Split("*")
         mark = 0
-        Dialdegree = UBound(StrArray)
+        LastIndex = UBound(StrArray)
         LengthNow = 0
-        While LengthNow <= Dialdegree
+        While LengthNow <= LastIndex
             RadN = SkyInput & StrArray(LengthNow)
             QueryN = SkyReplaceBad(Request.Form(RadN))
-            SkyAllClass = SkyAllClass & QueryN.ToString() & "*"
+            SkyAllScore = SkyAllScore & QueryN.ToString() & "*"
             SkySum = SkySum + CInt(Val(QueryN)) '未选的题按0分
             LengthNow = LengthNow + 1
         End While
         SkySumT = SkySum.ToString()
-        SkyAllClass = SkyAllClass.Trim("*")
+        SkyAllScore = SkyAllScore.Trim("*")
         TName = "SkyTeacherCorse"
         JustOpenInfo(1) = Literal1.Text.ToString
         JustOpenInfo(2) = Literal2.Text.ToString
         JustOpenInfo(3) = Literal3.Text.ToString
         JustOpenInfo(4) = Literal8.Text.ToString
-        JustOpenInfo(5) = SkyAllClass
+        JustOpenInfo(5) = SkyAllScore
         JustOpenInfo(6) = SkySumT
 
         JustOpenInfo(7) = CType(Session(SkyUserID), String)
