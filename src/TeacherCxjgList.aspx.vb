@@ -49,22 +49,22 @@ Public Partial Class TeacherCxjgList
         TotalStringArray(3) = STable
         TotalStringArray(4) = "id"
         '
-        Dim Opraction As String
-        Opraction = DisPlayUrlPageCurrent() '设置传入参数
-        DataGridPage(DataArtList, TotalStringArray, LiteralFY, CInt(Opraction)) '(PageSize)
+        Dim CurrentPage As String
+        CurrentPage = DisPlayUrlPageCurrent() '设置传入参数
+        DataGridPage(DataArtList, TotalStringArray, LiteralFY, CInt(CurrentPage)) '(PageSize)
     End Function
 #End Region
 #Region "DataGriy事件"
     Private Sub DataArtList_ItemDataBound(ByVal sender As Object, ByVal e As System.Web.UI.WebControls.DataGridItemEventArgs) Handles DataArtList.ItemDataBound
         If e.Item.ItemType = ListItemType.Item Or e.Item.ItemType = ListItemType.AlternatingItem Then
             DataRowColorChange(e)
-            Dim USA As String = e.Item.Cells(9).Text.ToString
-            If USA = "1" Then
-                USA = "学生"
+            Dim UserType As String = e.Item.Cells(9).Text.ToString
+            If UserType = "1" Then
+                UserType = "学生"
             Else
-                USA = "教师"
+                UserType = "教师"
             End If
-            e.Item.Cells(9).Text = USA
+            e.Item.Cells(9).Text = UserType
         End If
     End Sub
 #End Region
