@@ -62,7 +62,7 @@ Public Class pjAdmin_Grade
         End If
     End Sub
 
-    '第三步:修改/删除
+    '修改/删除
     Private Sub DataArtList_ItemCommand(ByVal source As Object, ByVal e As System.Web.UI.WebControls.DataGridCommandEventArgs) Handles DataArtList.ItemCommand
         Dim ArtID As String = e.Item.Cells(0).Text.ToString()
 
