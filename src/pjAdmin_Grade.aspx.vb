@@ -121,7 +121,7 @@ Public Class pjAdmin_Grade
 #End Region
 
     Private Sub Btn1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Btn1.Click
-        Dim NewsID As String = TxtNote.ToolTip.ToString
+        Dim GradeID As String = TxtNote.ToolTip.ToString
         Dim CurrentRow As Integer
         Dim SkyOpera, Sky_Log As String
         Dim SkyTab As String = "SkyGrade"
@@ -135,7 +135,7 @@ Public Class pjAdmin_Grade
             Exit Sub
         End If
         InputBox(3) = CDbl(InputBox(3)).ToString(CultureInfo.InvariantCulture)
-        If NewsID = "" Then
+        If GradeID = "" Then
             SkyOpera = "Insert Into " & SkyTab & "(SkyGrade,SkyInfo,SkyIMG,SkyNum)"
             SkyOpera &= " Values('" & InputBox(1) & "','" & InputBox(2) & "','" & InputBox(4) & "'," & InputBox(3) & ")"
             Sky_Log = "增加新的等级"
@@ -143,7 +143,7 @@ Public Class pjAdmin_Grade
             SkyOpera = "Update " & SkyTab & " Set SkyGrade='" & InputBox(1) & "'"
             SkyOpera &= ",SkyInfo='" & InputBox(2) & "'"
             SkyOpera &= ",SkyImg='" & InputBox(4) & "'"
-            SkyOpera &= ",SkyNum=" & InputBox(3) & " Where ID=" & ToIdLiteral(NewsID)
+            SkyOpera &= ",SkyNum=" & InputBox(3) & " Where ID=" & ToIdLiteral(GradeID)
             Sky_Log = "修改等级"
         End If
         CurrentRow = XCSqlOpr(SkyOpera)
