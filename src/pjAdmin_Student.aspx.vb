@@ -86,7 +86,6 @@ Public Class pjAdmin_Student
         Dim ChkSelect As CheckBox = New CheckBox
         Dim str As String
         Dim FilesDel As String
-        Dim myStr As String
         For Each myitem In DataArtList.Items
             ' Each row's ChkSelect carries its record ID in its ToolTip.
             ChkSelect = myitem.FindControl("ChkSelect")
@@ -98,11 +97,10 @@ Public Class pjAdmin_Student
         If FilesDel = "" Then
             Response.Write(ShowMessage("请选择要删除的记录"))
         Else
-            myStr = FilesDel
             Dim StrTmp() As String
             ' FilesDel always ends in "*", so the split leaves an empty last element that the loop
             ' below skips. For example, IDs 3 and 7 give "3*7*", which splits to "3", "7" and "".
-            StrTmp = myStr.Split(CChar("*"))
+            StrTmp = FilesDel.Split(CChar("*"))
             FilesDel = "Delete From SkyContent Where"
             Dim i As Integer
             For i = 0 To UBound(StrTmp) - 1
