@@ -47,19 +47,19 @@ Public Class pjAdmin_Student
     End Sub
 
     Private Sub DataArtList_ItemCommand(ByVal source As Object, ByVal e As System.Web.UI.WebControls.DataGridCommandEventArgs) Handles DataArtList.ItemCommand
-        Dim arrfilename As String, arrName(), MyTableName, mySQL As String
+        Dim RecordID As String, arrName(), MyTableName, mySQL As String
         ' Cell 0 holds the record ID. It is only used in SQL after IsRecordID accepts it.
-        arrfilename = e.Item.Cells(0).Text.ToString '数据库中对应的id
-        If e.CommandName.ToLower = "modify" AndAlso IsRecordID(arrfilename) Then
+        RecordID = e.Item.Cells(0).Text.ToString '数据库中对应的id
+        If e.CommandName.ToLower = "modify" AndAlso IsRecordID(RecordID) Then
             MyTableName = "SkyContent"
-            mySQL = "Select * From " & MyTableName & " Where ID=" & arrfilename
+            mySQL = "Select * From " & MyTableName & " Where ID=" & RecordID
             Dim MyDataSet As DataSet
             MyDataSet = New DataSet
             MyDataSet = CreateDataSet(mySQL, MyTableName) '创建数据集
             ' A nonzero row count means the record was found. If none is found, the form is left
             ' unchanged.
             If MyDataSet.Tables(MyTableName).Rows.Count Then
-                TxtNote.ToolTip = arrfilename
+                TxtNote.ToolTip = RecordID
                 TxtNote.Text = IsNullDate(MyDataSet.Tables(MyTableName).Rows(0)("SContent1"))
                 TxtShowID.Text = IsNullDate(MyDataSet.Tables(MyTableName).Rows(0)("ShowID"))
                 TxtC1.Text = IsNullDate(MyDataSet.Tables(MyTableName).Rows(0)("SScore1"))
@@ -121,7 +121,7 @@ Public Class pjAdmin_Student
         End If
     End Sub
     Private Sub Btn1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Btn1.Click
-        Dim arrName() As String, MyFilesID, MyTableName, mySQL, MyLogMess As String, MyMax As Integer
+        Dim arrName() As String, MyFilesID, MyTableName, mySQL, MyLogMess As String, Ret As Integer
         ' An empty ToolTip means insert mode. The modify command stores the record ID here to
         ' switch the button to update mode.
         MyFilesID = TxtNote.ToolTip.ToString
@@ -163,12 +163,12 @@ Public Class pjAdmin_Student
             MyLogMess = "修改学生评价内容"
         End If
         If AllNumeric Then
-            MyMax = XCSqlOpr(mySQL) '0成功
+            Ret = XCSqlOpr(mySQL) '0成功
         Else
             ' Any non-numeric field skips the database and is reported as a failure.
-            MyMax = -1
+            Ret = -1
         End If
-        If MyMax = 0 Then
+        If Ret = 0 Then
             ' Clearing the ToolTip returns the form to insert mode for the next save.
             TxtNote.ToolTip = ""
             TxtNote.Text = ""
