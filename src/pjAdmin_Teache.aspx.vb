@@ -52,14 +52,14 @@ Public Class pjAdmin_Teacher
 
     Private Function ShowFpage()
         Dim SingQ As String() = New String(4) {}
-        Dim strSql, mainTable As String
+        Dim CurrentPage, mainTable As String
         mainTable = "SkyContent"
         SingQ(1) = "Select Count(*) From " & mainTable & "" & " Where SkyType=2"
         SingQ(2) = "Select * From " & mainTable & " Where SkyType=2" & "  Order by ID Asc"
         SingQ(3) = mainTable
         SingQ(4) = "id"
-        strSql = DisPlayUrlPageCurrent()
-        Me.DataGridPage(Me.DataArtList, SingQ, Me.LiteralFY, CInt(strSql))
+        CurrentPage = DisPlayUrlPageCurrent()
+        Me.DataGridPage(Me.DataArtList, SingQ, Me.LiteralFY, CInt(CurrentPage))
     End Function
     Private Sub DataArtList_ItemDataBound(ByVal sender As Object, ByVal e As System.Web.UI.WebControls.DataGridItemEventArgs) Handles DataArtList.ItemDataBound
         If e.Item.ItemType = ListItemType.Item Or e.Item.ItemType = ListItemType.AlternatingItem Then
