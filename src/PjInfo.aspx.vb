@@ -187,9 +187,9 @@ Public Class PjInfo
         Array(10) = Session(SkyUserType)
 
         ''''''''''
-      TotalNum = CreateDataTableParam("Select Count(*) From " & TName & " Where SkyCID=? And InUserID=? And InUserType=?", TName, Array(1), Array(7), Array(10)).Rows(0)(0) '已经评价过的不再插入
+      Ret = CreateDataTableParam("Select Count(*) From " & TName & " Where SkyCID=? And InUserID=? And InUserType=?", TName, Array(1), Array(7), Array(10)).Rows(0)(0) '已经评价过的不再插入
       ''''''''''
-      If TotalNum = 0 Then
+      If Ret = 0 Then
             Sql = "Insert Into " & TName & "(SkyCID,SkyCName,UserID,UserName,"
             Sql = Sql & "SkyCorse,SkyCorseInt,InUserID,InUserName,SkyIP,InUserType)"
             Sql = Sql & " Values('" & Array(1) & "','" & Array(2) & "','"
